@@ -1,0 +1,54 @@
+Partial Class ctlDoc_Diagram_Relationships
+    Inherits System.Windows.Forms.UserControl
+
+    Friend WithEvents C1CommandLink19 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents mnuEdit_SelectAll As C1.Win.C1Command.C1Command
+    Friend WithEvents C1CommandLink7 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CommandLink20 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents mnuDiagram_CodePreview As C1.Win.C1Command.C1Command
+    Friend WithEvents cmlContext_Diagram_CodePreview As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents mnuView As C1.Win.C1Command.C1CommandMenu
+    Friend WithEvents C1CommandLink21 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents mnuDiagram_Refresh As C1.Win.C1Command.C1Command
+    Friend WithEvents cmlContext_Diagram_Arrange As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents cmlContext_Diagram_Refresh As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CommandLink5 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CommandLink22 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents mnuDiagram_ShowHideRelationships As C1.Win.C1Command.C1CommandMenu
+    Friend WithEvents C1CommandLink23 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CommandHolder As C1.Win.C1Command.C1CommandHolder
+    Friend WithEvents mnuDiagram_AddShape As C1.Win.C1Command.C1Command
+    Friend WithEvents C1CommandLink24 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents mnuDiagram_ShowHideShapes As C1.Win.C1Command.C1CommandMenu
+    Friend WithEvents C1CommandLink3 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CommandLink25 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents mnuDiagram_ShowHideRelationships_Constraints As C1.Win.C1Command.C1Command
+    Friend WithEvents C1ContextMenu_Diagram As C1.Win.C1Command.C1ContextMenu
+    Friend WithEvents C1CommandLink26 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents mnuDiagram_ShowHideRelationships_Depends As C1.Win.C1Command.C1Command
+    Friend WithEvents C1CommandLink6 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CommandLink27 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents mnuDiagram_ShowHideRelationships_Executes As C1.Win.C1Command.C1Command
+    Friend WithEvents C1CommandLink28 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CommandLink1 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents mnuDiagram_ShowHideRelationships_Fires As C1.Win.C1Command.C1Command
+    Friend WithEvents C1CommandLink29 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents mnuDiagram_ShowHideRelationships_ShowAll As C1.Win.C1Command.C1Command
+    Friend WithEvents ERMDiagram As SQLDiagrams_Class_Library.Diagrams.ERM.ctlERMRelationshipsDiagram
+    Friend WithEvents C1CommandLink30 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents mnuDiagram_AddAllRelatedShapes As C1.Win.C1Command.C1Command
+    Friend WithEvents mnuDiagram_ShowHideRelationships_HideAll As C1.Win.C1Command.C1Command
+    Friend WithEvents C1CommandLink31 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents cmlContext_Edit_DeleteFromDiagram As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CommandLink32 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents mnuDiagram_ShowHideShapes_Tables As C1.Win.C1Command.C1Command
+    Friend WithEvents mnuDiagram_ShowHideShapes_Views As C1.Win.C1Command.C1Command
+    Friend WithEvents mnuDiagram_ShowHideShapes_SPs As C1.Win.C1Command.C1Command
+    Friend WithEvents cmlContext_Diagram_ShowRelationshipLabels As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CommandLink33 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents mnuDiagram_ShowHideShapes_Functions As C1.Win.C1Command.C1Command
+    Friend WithEvents C1CommandLink34 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents cmlContext_Diagram_AddAllRelatedShapes As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents mnuDiagram_ShowHideShapes_Triggers As C1.Win.C1Command.C1Command
+    Friend WithEvents C1CommandLink35 As C1.Win.C1Command.C1CommandLink
+End Class
