@@ -1,0 +1,2 @@
+Namespace SQLDMO
+End Namespace
