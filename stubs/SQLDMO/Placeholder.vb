@@ -1,2 +1,0 @@
-Namespace SQLDMO
-End Namespace
