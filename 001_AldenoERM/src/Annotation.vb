@@ -52,6 +52,41 @@ Public Class Annotation
         Both = 3
     End Enum
 
+#Region " Constructors "
+
+    ''' <summary>
+    ''' An annotation in the default control font.
+    ''' </summary>
+    Public Sub New()
+        Me.New(Control.DefaultFont)
+    End Sub
+
+    ''' <summary>
+    ''' A visible annotation in the given font, black text and a default StringFormat.
+    ''' </summary>
+    Public Sub New(ByVal Font As Font)
+        _Font = Font
+        _StringFormat = New StringFormat
+        _ForeColor = Color.Black
+        _Visible = True
+    End Sub
+
+    Public Sub New(ByVal Prototype As Annotation)
+        Me.New()
+        FromPrototype(Prototype)
+    End Sub
+
+    Public Sub New(ByVal Xml As String)
+        Me.New()
+        Deserialize(Xml)
+    End Sub
+
+    Public Sub New(ByVal info As SerializationInfo, ByVal context As StreamingContext)
+        Me.New(info.GetString("Data"))
+    End Sub
+
+#End Region
+
 #Region " Properties "
 
     <Description("Returns the parent shape or pivot object for this pivot, if any.")> _
@@ -426,7 +461,7 @@ Public Class Annotation
     End Sub
 
     Public Overridable Function Clone() As Object Implements ICloneable.Clone
-        Return New Shape(SerializeAnnotation(""))
+        Return New Annotation(SerializeAnnotation(""))
     End Function
 
 #End Region

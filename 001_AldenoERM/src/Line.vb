@@ -1225,10 +1225,10 @@ Public Class Line
             Dim objPivot As Pivot
 
             objPivot = CType(Me.m_pivots(0), Pivot)
-            If objPivot.UpdateDock = True Then objPivot.Dock = Me.GetDock(objPivot)
+            If objPivot.mblnAutoDocks = True Then objPivot.Dock = Me.GetDock(objPivot)
             If Me.m_pivots.Count > 1 Then
                 objPivot = CType(Me.m_pivots(Me.m_pivots.Count - 1), Pivot)
-                If objPivot.UpdateDock = True Then objPivot.Dock = Me.GetDock(objPivot)
+                If objPivot.mblnAutoDocks = True Then objPivot.Dock = Me.GetDock(objPivot)
             End If
         End If
     End Sub
@@ -1239,10 +1239,10 @@ Public Class Line
         Dim objPivot As Pivot
 
         objPivot = CType(Me.m_pivots(0), Pivot)
-        objPivot.UpdateDock = Value
+        objPivot.mblnAutoDocks = Value
         If Me.m_pivots.Count > 1 Then
             objPivot = CType(Me.m_pivots(Me.m_pivots.Count - 1), Pivot)
-            objPivot.UpdateDock = Value
+            objPivot.mblnAutoDocks = Value
         End If
     End Sub
 
@@ -1426,19 +1426,19 @@ Public Class Line
         Next
 
         objPivot = CType(m_pivots(0), Pivot)
-        If objPivot.UpdateDock = True Then
+        If objPivot.mblnAutoDocks = True Then
             If m_suspendDock = False Then objPivot.Dock = Me.GetDock(objPivot)
         End If
         ' Each end's neighbour is the pivot next to it. With exactly two pivots, the two ends
         ' are each other's neighbour.
-        objPivot.Neighbour = CType(m_pivots(1), Pivot)
+        objPivot.mobjPivot = CType(m_pivots(1), Pivot)
         objPivot.ChangeAnchor = True
 
         objPivot = CType(m_pivots(lastPivot), Pivot)
-        If objPivot.UpdateDock = True Then
+        If objPivot.mblnAutoDocks = True Then
             If m_suspendDock = False Then objPivot.Dock = Me.GetDock(objPivot)
         End If
-        objPivot.Neighbour = CType(m_pivots(lastPivot - 1), Pivot)
+        objPivot.mobjPivot = CType(m_pivots(lastPivot - 1), Pivot)
         objPivot.ChangeAnchor = True
 
         Dim intPivot As Integer

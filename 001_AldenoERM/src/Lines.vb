@@ -9,6 +9,12 @@ Public Class Lines
     ''' </summary>
     Friend KeepReferences As Boolean = True
 
+    ''' <summary>
+    ''' Lines have no stacking order; the model clears this on a selection list as it does
+    ''' Shapes.Sorted, and nothing reads it.
+    ''' </summary>
+    Friend Sorted As Boolean = True
+
 #Region "Lines Collection Events"
 
     Public Event Cleared()
@@ -75,7 +81,7 @@ Public Class Lines
         ' follows this same order.
         MyBase.Add(key, l)
         AddHandlers(l)
-        l.InternalKey = key
+        l.m_key = key
         OnLineAdded(l)
         Return l
     End Function
@@ -85,7 +91,7 @@ Public Class Lines
         Dim l As New Line(StartShape, EndShape)
         MyBase.Add(key, l)
         AddHandlers(l)
-        l.InternalKey = key
+        l.m_key = key
         OnLineAdded(l)
         Return l
     End Function
@@ -95,7 +101,7 @@ Public Class Lines
         Dim l As New Line(StartShape, EndLocation)
         MyBase.Add(key, l)
         AddHandlers(l)
-        l.InternalKey = key
+        l.m_key = key
         OnLineAdded(l)
         Return l
     End Function
@@ -105,7 +111,7 @@ Public Class Lines
         Dim l As New Line(StartShape, EndShape, StartDock, EndDock)
         MyBase.Add(key, l)
         AddHandlers(l)
-        l.InternalKey = key
+        l.m_key = key
         OnLineAdded(l)
         Return l
     End Function
@@ -115,7 +121,7 @@ Public Class Lines
         Dim l As New Line(StartShape, EndShape, Prototype)
         MyBase.Add(key, l)
         AddHandlers(l)
-        l.InternalKey = key
+        l.m_key = key
         OnLineAdded(l)
         Return l
     End Function
@@ -125,7 +131,7 @@ Public Class Lines
         Dim l As New Line(StartShape, EndShape, StartDock, EndDock, Prototype)
         MyBase.Add(key, l)
         AddHandlers(l)
-        l.InternalKey = key
+        l.m_key = key
         OnLineAdded(l)
         Return l
     End Function
@@ -135,7 +141,7 @@ Public Class Lines
 
         MyBase.Add(key, Line)
         AddHandlers(Line)
-        Line.InternalKey = key
+        Line.m_key = key
         OnLineAdded(Line)
         Return Line
     End Function

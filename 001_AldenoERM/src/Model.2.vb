@@ -14,50 +14,32 @@ Partial Public Class Model
 
 #Region " Private Members "
 
-    Private mStepX As Integer = 16
-    Private mStepY As Integer = 16
 
     'Collections
-    Private WithEvents mShapes As Shapes = New Shapes
-    Private WithEvents mLines As Lines = New Lines
 
-    Private mGrouping As Grouping = New Grouping
 
     'Persistent store so actions can be undone.
-    Private mUndoList As New UndoList
 
-    Private mTimer As New System.Timers.Timer
 
     'Markers
-    Private mHandle As Shape.HandleType = Shape.HandleType.None
 
-    Private mCaret As New Caret
 
     'Commandline
-    Private mActionStyle As ActionStyleEnum = ActionStyleEnum.Realtime
     Private mInteractiveMode As InteractiveModeEnum = InteractiveModeEnum.None
     Private mDeleteMode As DeleteModeEnum = DeleteModeEnum.None
 
     'Drawing
-    Private mRender As New Render
 
     'Shape Boxes
-    Private mRenderRectangle As New Rectangle
-    Private mDrawRectangle As New Rectangle
 
     'Flags
     Private mDragScroll As Boolean = True
     Private mDragSelect As Boolean = True
-    Private mShowTooltips As Boolean = True
     Private mSyncMode As SyncModeEnum = SyncModeEnum.SyncModeNormal
 
-    Private mPrototype As Shape
-    Private mDragShape As Shape
-    Private mEditAnnotation As Annotation
+    Private mobjDragShape As Shape
     Private mSuspended As Boolean
-    Private mAlignGrid As Boolean
 
-    Private mModelSize As Size
 
 #End Region
 
@@ -81,6 +63,8 @@ Partial Public Class Model
         'Check the user has a valid license
         LicenseManager.IsValid(GetType(Model))
 
+        InitializeModel()
+
         ' The whole model arrives as one XML string under the "Data" key, and GetString throws
         ' a SerializationException if that key is absent. Children are loaded, the same as
         ' with DeSerialize(XML).
@@ -95,21 +79,21 @@ Partial Public Class Model
     <Description("Specifies the mode used to draw the model elements."), Category("Advanced")> _
     Overridable Property SmoothingMode() As SmoothingMode
         Get
-            Return mRender.SmoothingMode
+            Return mrenSourceRender.SmoothingMode
         End Get
         Set(ByVal Value As SmoothingMode)
 
             'Fired the changed event if required
-            If Value <> mRender.SmoothingMode Then
+            If Value <> mrenSourceRender.SmoothingMode Then
 
                 'Set the value on the grid
-                mRender.SmoothingMode = Value
+                mrenSourceRender.SmoothingMode = Value
 
                 'Refresh the renderlist
-                mRender.RenderModel(mRenderRectangle)
+                mrenSourceRender.RenderModel(mrctModelRect)
 
                 'Redraw the model.
-                Draw(mDrawRectangle)
+                d608439917c47866(hr)
 
             End If
         End Set
@@ -118,13 +102,13 @@ Partial Public Class Model
     <Description("Provides access to the model's shapes collection."), Category("Data"), Browsable(False)> _
     Public Property Shapes() As Shapes
         Get
-            Return mShapes
+            Return mobjShapes
         End Get
         Set(ByVal Value As Shapes)
             ' mShapes is declared WithEvents, so assigning it moves any handlers declared with
             ' Handles mShapes to the new collection. Events from the old collection no longer
             ' reach this model. The render lists are not rebuilt here.
-            mShapes = Value
+            mobjShapes = Value
         End Set
     End Property
 
@@ -138,13 +122,13 @@ Partial Public Class Model
     <Description("Provides access to the model's lines collection."), Category("Data"), Browsable(False)> _
     Public Property Lines() As Lines
         Get
-            Return mLines
+            Return mobjLines
         End Get
         Set(ByVal Value As Lines)
             ' mLines is declared WithEvents, so assigning it moves any handlers declared with
             ' Handles mLines to the new collection. Events from the old collection no longer
             ' reach this model. The render lists are not rebuilt here.
-            mLines = Value
+            mobjLines = Value
         End Set
     End Property
 
@@ -168,37 +152,37 @@ Partial Public Class Model
     <Description("Sets or gets the shape that will be the model prototype."), Category("Data"), Browsable(False)> _
     Overridable Property Prototype() As Shape
         Get
-            Return mPrototype
+            Return hz
         End Get
         Set(ByVal Value As Shape)
-            mPrototype = Value
+            hz = Value
         End Set
     End Property
 
     <Description("Sets or gets the shape that will be used to display drag operations."), Category("Data"), Browsable(False)> _
     Overridable Property DragShape() As Shape
         Get
-            Return mDragShape
+            Return mobjDragShape
         End Get
         Set(ByVal Value As Shape)
-            mDragShape = Value
+            mobjDragShape = Value
         End Set
     End Property
 
     <Description("Sets or retrieves the method used to render actions in the model."), Category("Behavior")> _
     Overridable Property ActionStyle() As ActionStyleEnum
         Get
-            Return mActionStyle
+            Return d228e0b071bd6b3a
         End Get
         Set(ByVal Value As ActionStyleEnum)
-            mActionStyle = Value
+            d228e0b071bd6b3a = Value
 
             ' Realtime maps to a Solid decoration, and every other style maps to Normal.
             ' Nothing is re-rendered here, so the change shows on the next render.
             If Value = ActionStyleEnum.Realtime Then
-                mRender.DecorationStyle = Aldeno.ERM.Render.DecorationStyleEnum.Solid
+                mrenSourceRender.DecorationStyle = Aldeno.ERM.Render.DecorationStyleEnum.Solid
             Else
-                mRender.DecorationStyle = Aldeno.ERM.Render.DecorationStyleEnum.Normal
+                mrenSourceRender.DecorationStyle = Aldeno.ERM.Render.DecorationStyleEnum.Normal
             End If
         End Set
     End Property
@@ -226,31 +210,31 @@ Partial Public Class Model
     <Description("Sets or gets a reference to model's undo list."), Category("Data"), Browsable(False)> _
     Public Property UndoList() As UndoList
         Get
-            Return mUndoList
+            Return mobjAction
         End Get
         Set(ByVal Value As UndoList)
-            mUndoList = Value
+            mobjAction = Value
         End Set
     End Property
 
     <Description("Sets or retrieves a boolean value determining if the model renders shadows."), Category("Behavior")> _
     Overridable Property ShowShadows() As Boolean
         Get
-            Return mRender.DrawShadows
+            Return mrenSourceRender.DrawShadows
         End Get
         Set(ByVal Value As Boolean)
 
 
             'Fired the changed event if required
-            If mRender.DrawShadows <> Value Then
+            If mrenSourceRender.DrawShadows <> Value Then
 
-                mRender.DrawShadows = Value
+                mrenSourceRender.DrawShadows = Value
 
                 'Refresh the renderlist
-                mRender.RenderModel(mRenderRectangle)
+                mrenSourceRender.RenderModel(mrctModelRect)
 
                 'Refresh the drawing
-                Draw(mDrawRectangle)
+                d608439917c47866(hr)
 
             End If
         End Set
@@ -259,21 +243,21 @@ Partial Public Class Model
     <Description("Determines if the model renders the current selection path for shapes and lines."), Category("Behavior")> _
     Overridable Property ShowSelection() As Boolean
         Get
-            Return mRender.ShowSelection
+            Return mrenSourceRender.ShowSelection
         End Get
         Set(ByVal Value As Boolean)
             ' The comparison skips the full re-render and redraw when the value is unchanged.
             ' The render list is refreshed before Draw so the drawing reflects the new
             ' setting.
-            If mRender.ShowSelection <> Value Then
+            If mrenSourceRender.ShowSelection <> Value Then
 
-                mRender.ShowSelection = Value
+                mrenSourceRender.ShowSelection = Value
 
                 'Refresh the renderlist
-                mRender.RenderModel(mRenderRectangle)
+                mrenSourceRender.RenderModel(mrctModelRect)
 
                 'Refresh the drawing
-                Draw(mDrawRectangle)
+                d608439917c47866(hr)
             End If
         End Set
     End Property
@@ -281,77 +265,77 @@ Partial Public Class Model
     <Description("Determines if the model shows tooltips for shapes, lines and pivots."), Category("Behavior")> _
     Overridable Property ShowTooltips() As Boolean
         Get
-            Return mShowTooltips
+            Return hx
         End Get
         Set(ByVal Value As Boolean)
-            mShowTooltips = Value
+            hx = Value
         End Set
     End Property
 
     <Description("Sets or retrieves a point used to offset the shadows in the model."), Category("Appearance")> _
     Overridable Property ShadowOffset() As Point
         Get
-            Return mRender.ShadowOffset
+            Return mrenSourceRender.ShadowOffset
         End Get
         Set(ByVal Value As Point)
             ' Unlike the guarded setters, ShadowOffset, GridColor and GridSize re-render and
             ' redraw on every set, even with an unchanged value.
-            mRender.ShadowOffset = Value
+            mrenSourceRender.ShadowOffset = Value
 
             'Refresh the renderlist
-            mRender.RenderModel(mRenderRectangle)
+            mrenSourceRender.RenderModel(mrctModelRect)
 
             'Refresh the drawing
-            Draw(mDrawRectangle)
+            d608439917c47866(hr)
         End Set
     End Property
 
     <Description("Sets or retrieves the color used to render the grid."), Category("Appearance")> _
     Property GridColor() As Color
         Get
-            Return mRender.GridColor
+            Return mrenSourceRender.GridColor
         End Get
         Set(ByVal Value As Color)
-            mRender.GridColor = Value
+            mrenSourceRender.GridColor = Value
 
             'Refresh the renderlist
-            mRender.RenderModel(mRenderRectangle)
+            mrenSourceRender.RenderModel(mrctModelRect)
 
             'Refresh the drawing
-            Draw(mDrawRectangle)
+            d608439917c47866(hr)
         End Set
     End Property
 
     <Description("Sets or retrieves the size object used to determine the grid spacing."), Category("Layout")> _
     Overloads Property GridSize() As Size
         Get
-            Return mRender.GridSize
+            Return mrenSourceRender.GridSize
         End Get
         Set(ByVal Value As Size)
-            mRender.GridSize = Value
+            mrenSourceRender.GridSize = Value
 
             'Refresh the renderlist
-            mRender.RenderModel(mRenderRectangle)
+            mrenSourceRender.RenderModel(mrctModelRect)
 
             'Refresh the drawing
-            Draw(mDrawRectangle)
+            d608439917c47866(hr)
         End Set
     End Property
 
     <Description("Sets or retrieves the size object used to determine the grid spacing."), Category("Appearance")> _
     Overloads Property GridStyle() As Render.GridStyleEnum
         Get
-            Return mRender.GridStyle
+            Return mrenSourceRender.GridStyle
         End Get
         Set(ByVal Value As Render.GridStyleEnum)
-            If mRender.GridStyle <> Value Then
-                mRender.GridStyle = Value
+            If mrenSourceRender.GridStyle <> Value Then
+                mrenSourceRender.GridStyle = Value
 
                 'Refresh the renderlist
-                mRender.RenderModel(mRenderRectangle)
+                mrenSourceRender.RenderModel(mrctModelRect)
 
                 'Refresh the drawing
-                Draw(mDrawRectangle)
+                d608439917c47866(hr)
             End If
         End Set
     End Property
@@ -359,35 +343,35 @@ Partial Public Class Model
     <Description("Sets or retrieves the size of the internal model."), Category("Layout")> _
     Public Property ModelSize() As Size
         Get
-            Return mModelSize
+            Return hy
         End Get
         Set(ByVal Value As Size)
             ' There is no comparison, so every set recomputes the translated size and calls
             ' ModelSizeChanged, even with the same size.
-            mModelSize = Value
+            hy = Value
 
             'Retrieve the translated size
             UpdateTranslatedSize()
 
             'Set the scrollbar change flag
-            ModelSizeChanged()
+            UpdateTranslatedSize()
         End Set
     End Property
 
     <Description("Sets or retrieves a boolean value determining if the model renders the grid."), Category("Behavior")> _
     Public Overloads Property ShowGrid() As Boolean
         Get
-            Return mRender.DrawGrid
+            Return mrenSourceRender.DrawGrid
         End Get
         Set(ByVal Value As Boolean)
-            If mRender.DrawGrid <> Value Then
-                mRender.DrawGrid = Value
+            If mrenSourceRender.DrawGrid <> Value Then
+                mrenSourceRender.DrawGrid = Value
 
                 'Refresh the renderlist
-                mRender.RenderModel(mRenderRectangle)
+                mrenSourceRender.RenderModel(mrctModelRect)
 
                 'Refresh the drawing
-                Draw(mDrawRectangle)
+                d608439917c47866(hr)
             End If
         End Set
     End Property
@@ -432,64 +416,64 @@ Partial Public Class Model
     <Description("Retrieves the renderlist object containing all shapes to be rendered."), Category("Data"), Browsable(False)> _
     Public ReadOnly Property ShapeRenderList() As RenderList
         Get
-            Return mShapeRenderList
+            Return c90fed8eeb0769ef
         End Get
     End Property
 
     <Description("Retrieves the renderlist object containing all Lines to be rendered."), Category("Data"), Browsable(False)> _
     Public ReadOnly Property LineRenderList() As RenderList
         Get
-            Return mLineRenderList
+            Return a36f28c0096af636
         End Get
     End Property
 
     <Description("Gets or sets an instance of the render class used to draw the model."), Category("Data"), Browsable(False)> _
     Public Property Render() As Render
         Get
-            Return mRender
+            Return mrenSourceRender
         End Get
         Set(ByVal Value As Aldeno.ERM.Render)
             ' Smoothing, shadows, grid, zoom, selection and alpha correction are all read and
             ' written through mRender. Replacing it therefore replaces every one of those
             ' settings, and the render bitmap, at once.
-            mRender = Value
+            mrenSourceRender = Value
         End Set
     End Property
 
     <Description("Returns the current render bitmap."), Category("Data"), Browsable(False)> _
     Public ReadOnly Property RenderBitmap() As Bitmap
         Get
-            Return mRender.Bitmap
+            Return mrenSourceRender.Bitmap
         End Get
     End Property
 
     <Description("Sets or retrieves the current zoom level as a percentage."), Category("Behavior")> _
     Public Property Zoom() As Integer
         Get
-            Return mRender.Zoom
+            Return mrenSourceRender.Zoom * 100
         End Get
         Set(ByVal Value As Integer)
-            If Value <> mRender.Zoom Then
-                Dim intZoom As Integer = mRender.Zoom
+            If Value <> mrenSourceRender.Zoom * 100 Then
+                Dim intZoom As Integer = mrenSourceRender.Zoom * 100
 
                 ' The translated size and the scrollbars are updated first, then the render
                 ' list is refreshed at the new zoom.
-                mRender.Zoom = Value
+                mrenSourceRender.Zoom = Value / 100
 
                 'Retrieve the translated size
                 UpdateTranslatedSize()
 
                 'Set the scrollbar change flag
-                UpdateScrollbars()
+                jx(intZoom, Value)
 
                 'Refresh the renderlist
-                mRender.RenderModel(mRenderRectangle)
+                mrenSourceRender.RenderModel(mrctModelRect)
 
                 'Refresh the drawing
                 If DesignMode Then
                     ' At run time no Draw is issued from this setter; only the designer view
                     ' is redrawn immediately.
-                    Draw(mDrawRectangle)
+                    d608439917c47866(hr)
                 End If
 
                 ' Raised last, after the render list is refreshed, and only when the zoom
@@ -510,17 +494,17 @@ Partial Public Class Model
     <Description("Sets or retrieves the value of the zoom gamma correction property."), Category("Advanced")> _
     Public Overloads Property AlphaCorrection() As Boolean
         Get
-            Return mRender.AlphaCorrection
+            Return mrenSourceRender.AlphaCorrection
         End Get
         Set(ByVal Value As Boolean)
-            If Value <> mRender.AlphaCorrection Then
-                mRender.AlphaCorrection = Value
+            If Value <> mrenSourceRender.AlphaCorrection Then
+                mrenSourceRender.AlphaCorrection = Value
 
                 'Refresh the renderlist
-                mRender.RenderModel(mRenderRectangle)
+                mrenSourceRender.RenderModel(mrctModelRect)
 
                 'Refresh the drawing
-                Draw(mDrawRectangle)
+                d608439917c47866(hr)
             End If
         End Set
     End Property
@@ -528,10 +512,10 @@ Partial Public Class Model
     <Description("Sets the annotation to be edited by the UUI editor"), Browsable(False)> _
     Protected Property EditAnnotation() As Annotation
         Get
-            Return mEditAnnotation
+            Return mobjTextEdit
         End Get
         Set(ByVal Value As Annotation)
-            mEditAnnotation = Value
+            mobjTextEdit = Value
         End Set
     End Property
 
@@ -554,7 +538,7 @@ Partial Public Class Model
     Public Overridable Sub DoCommand(ByVal Command As String, ByVal e As MouseEventArgs)
         ' Mouse coordinates are converted to model coordinates first. The Point overload
         ' expects model coordinates already.
-        ExecuteCommand(Command, GetModelPoint(e.X, e.Y))
+        ExecuteCommand(Command, jt(e.X, e.Y))
     End Sub
 
     'Serialize
@@ -601,7 +585,7 @@ Partial Public Class Model
         xml.Load(Path)
 
         'Clear all the current contents.
-        mRender.SuspendRender()
+        mrenSourceRender.SuspendRender()
         ' Both the render and the mSuspended flag are suspended before DeSerialize, so
         ' DrawModel does nothing while shapes and lines are being added. If Load or
         ' DeSerialize throws, nothing below runs, and both stay suspended until ResumeModel is
@@ -611,21 +595,21 @@ Partial Public Class Model
         ' The render lists are rebuilt from the loaded shapes and lines before the render
         ' resumes. This way the first render after loading uses the new contents, not the
         ' lists built for the previous model.
-        CreateShapeRenderList(mRenderRectangle)
-        CreateLineRenderList(mRenderRectangle)
-        mRender.ResumeRender()
+        CreateShapeRenderList(mrctModelRect)
+        CreateLineRenderList(mrctModelRect)
+        mrenSourceRender.ResumeRender()
         mSuspended = False
 
         'Refresh the drawing
-        mRender.RenderModel(mRenderRectangle)
-        Draw(mDrawRectangle)
+        mrenSourceRender.RenderModel(mrctModelRect)
+        d608439917c47866(hr)
 
     End Sub
 
     <Description("Suspends render, draw and layout operations for a model object.")> _
     Public Overridable Sub SuspendModel()
-        mRender.SuspendRender()
-        mShapes.SuspendOrder()
+        mrenSourceRender.SuspendRender()
+        mobjShapes.SuspendOrder()
         ' Shape ordering is suspended as well as rendering, so pair every call with
         ' ResumeModel, which resumes both. LoadModel suspends only the render.
         mSuspended = True
@@ -633,8 +617,8 @@ Partial Public Class Model
 
     <Description("Suspends render, draw and layout operations for a model object.")> _
     Public Overridable Sub ResumeModel()
-        mRender.ResumeRender()
-        mShapes.ResumeOrder()
+        mrenSourceRender.ResumeRender()
+        mobjShapes.ResumeOrder()
         ' Resuming does not draw. Call RenderModel or DrawModel to show changes made while
         ' suspended.
         mSuspended = False
@@ -646,21 +630,21 @@ Partial Public Class Model
         ' Only DrawModel checks mSuspended; the property setters call Draw directly and are
         ' not gated by this flag. A request made while suspended is dropped, not queued.
         If Not mSuspended Then
-            Draw(mDrawRectangle)
+            d608439917c47866(hr)
         End If
     End Sub
 
     <Description("Draws the clipped model area specified by the current draw rectangle and the supplied clip rectangle.")> _
     Public Overridable Sub DrawModel(ByVal ClipRectangle As Rectangle)
         If Not mSuspended Then
-            Draw(ClipRectangle)
+            d608439917c47866(ClipRectangle)
         End If
     End Sub
 
     Public Overridable Sub RenderModel()
         ' The render lists are not rebuilt here; the existing lists are rendered with the
         ' stored render rectangle. The overload below rebuilds both lists first.
-        mRender.RenderModel(mRenderRectangle)
+        mrenSourceRender.RenderModel(mrctModelRect)
     End Sub
 
     Public Overridable Sub RenderModel(ByVal RenderRectangle As Rectangle)
@@ -672,45 +656,45 @@ Partial Public Class Model
         CreateLineRenderList(RenderRectangle)
 
         'Redraw the model
-        mRender.RenderModel(RenderRectangle)
+        mrenSourceRender.RenderModel(RenderRectangle)
     End Sub
 
     <Description("Scrolls the viewable model to the supplied control.")> _
     Public Overridable Sub ScrollToShape(ByVal Shape As Shape)
-        ScrollShapeIntoView(Shape)
+        jp(Shape)
     End Sub
 
     <Description("Returns a model point from a mouse point.")> _
     Public Overridable Function PointToModel(ByVal x As Integer, ByVal y As Integer) As Point
-        Return GetModelPoint(x, y)
+        Return jt(x, y)
     End Function
 
     <Description("Returns a model point from a mouse point.")> _
     Public Overridable Function PointToModel(ByVal e As MouseEventArgs) As Point
-        Return GetModelPoint(e.X, e.Y)
+        Return jt(e.X, e.Y)
     End Function
 
     <Description("Returns a shape from a mouse point.")> _
     Public Overridable Function ShapeFromPoint(ByVal e As MouseEventArgs) As Shape
         ' ShapeFromPoint and LineFromPoint take control coordinates and convert them through
         ' GetModelPoint. ShapeFromModel and LineFromModel use the point exactly as given.
-        Return GetShapeAt(GetModelPoint(e.X, e.Y), False)
+        Return ShapeFromLocation(jt(e.X, e.Y), False)
     End Function
 
     <Description("Returns a shape from a mouse point.")> _
     Public Overridable Function ShapeFromPoint(ByVal x As Integer, ByVal y As Integer) As Shape
-        Return GetShapeAt(GetModelPoint(x, y), False)
+        Return ShapeFromLocation(jt(x, y), False)
     End Function
 
     <Description("Returns a shape from a model point.")> _
     Public Overridable Function ShapeFromModel(ByVal Location As Point) As Shape
-        Return GetShapeAt(Location, False)
+        Return ShapeFromLocation(Location, False)
     End Function
 
     <Description("Returns a shape from a model point.")> _
     Public Overridable Function ShapeFromModel(ByVal x As Integer, ByVal y As Integer) As Shape
         Dim poiLocation As New Point(x, y)
-        Return GetShapeAt(poiLocation, False)
+        Return ShapeFromLocation(poiLocation, False)
     End Function
 
     <Description("Returns all the shapes docked or anchored to a line.")> _
@@ -729,23 +713,23 @@ Partial Public Class Model
 
     <Description("Returns a line from a mouse point.")> _
     Public Overridable Function LineFromPoint(ByVal e As MouseEventArgs) As Line
-        Return GetLineAt(GetModelPoint(e.X, e.Y))
+        Return LineFromLocation(jt(e.X, e.Y))
     End Function
 
     <Description("Returns a line from a mouse point.")> _
     Public Overridable Function LineFromPoint(ByVal x As Integer, ByVal y As Integer) As Line
-        Return GetLineAt(GetModelPoint(x, y))
+        Return LineFromLocation(jt(x, y))
     End Function
 
     <Description("Returns a line from a model point.")> _
     Public Overridable Function LineFromModel(ByVal Location As Point) As Line
-        Return GetLineAt(Location)
+        Return LineFromLocation(Location)
     End Function
 
     <Description("Returns a line from a model point.")> _
     Public Overridable Function LineFromModel(ByVal x As Integer, ByVal y As Integer) As Line
         Dim poiLocation As New Point(x, y)
-        Return GetLineAt(poiLocation)
+        Return LineFromLocation(poiLocation)
     End Function
 
     <Description("Returns all lines docked to a shape.")> _
@@ -766,7 +750,7 @@ Partial Public Class Model
     Public Overridable Sub RemoveShape(ByVal Shape As Shape)
         ' Refresh repaints the control immediately instead of waiting for a later paint
         ' message.
-        RemoveShapeAndLines(Shape)
+        b89b124d086cea02(Shape)
 
         'Invalidate the main control to trigger a draw
         Refresh()
@@ -776,8 +760,8 @@ Partial Public Class Model
     Public Overridable Sub Clear()
 
         'Remove and delete all shapes and lines
-        mLines.Clear()
-        mShapes.Clear()
+        mobjLines.Clear()
+        mobjShapes.Clear()
 
         'Invalidate the main control to trigger a draw
         Refresh()
@@ -785,12 +769,12 @@ Partial Public Class Model
 
     <Description("Resizes a model to contain all items in the model.")> _
     Public Overridable Sub ResizeModel()
-        ResizeToContents(False)
+        jz(False)
     End Sub
 
     <Description("Resizes a model to contain all items in the model.")> _
     Public Overridable Sub ResizeModel(ByVal IncreaseOnly As Boolean)
-        ResizeToContents(IncreaseOnly)
+        jz(IncreaseOnly)
     End Sub
 
 #End Region
@@ -823,7 +807,7 @@ Partial Public Class Model
 
     <Description("Raises the shape Click event")> _
     Protected Overridable Sub OnShapeClick(ByVal sender As Object)
-        RaiseEvent ShapeClicked(sender)
+        RaiseEvent ShapeClick(sender)
     End Sub
 
     <Description("Raises the shape MouseUp event")> _
@@ -838,12 +822,12 @@ Partial Public Class Model
 
     <Description("Raises the shape Enter event")> _
     Protected Overridable Sub OnShapeEnter(ByVal sender As Object, ByVal e As MouseEventArgs)
-        RaiseEvent ShapeMouseEnter(sender, e)
+        RaiseEvent ShapeEnter(sender, e)
     End Sub
 
     <Description("Raises the shape Exit event")> _
     Protected Overridable Sub OnShapeLeave(ByVal sender As Object, ByVal e As MouseEventArgs)
-        RaiseEvent ShapeMouseLeave(sender, e)
+        RaiseEvent ShapeLeave(sender, e)
     End Sub
 
     <Description("Raises the shape DoubleClick event")> _

@@ -149,7 +149,7 @@ Partial Public Class Model
 
     <Description("Causes the PivotAnchorChanged event to be raised.")> _
     Protected Overridable Sub OnPivotAnchorChanged(ByVal sender As Object)
-        RaiseEvent PivotDockChanged(sender)
+        RaiseEvent PivotAnchorChanged(sender)
     End Sub
 
 
@@ -292,20 +292,20 @@ Partial Public Class Model
 
 
     <Description("Sets additional parameters for this control.")> _
-    Public Sub SetStyle(ByVal ControlStyles As ControlStyles, ByVal Flag As Boolean)
+    Public Overloads Sub SetStyle(ByVal ControlStyles As ControlStyles, ByVal Flag As Boolean)
         ' Only AnnotationDock is applied by this overload. Any other style is ignored without
         ' error.
         If ControlStyles = Model.ControlStyles.AnnotationDock Then
-            mobjSettings.AnnotationDock = Flag
+            ic.AnnotationDock = Flag
         End If
     End Sub
 
 
     <Description("Sets additional parameters for this control.")> _
-    Public Sub SetStyle(ByVal ControlStyles As ControlStyles, ByVal Value As Integer)
+    Public Overloads Sub SetStyle(ByVal ControlStyles As ControlStyles, ByVal Value As Integer)
         ' Only PreRenderFactor is applied by this overload. Any other style is ignored.
         If ControlStyles = Model.ControlStyles.PreRenderFactor Then
-            mobjSettings.PreRenderFactor = Value
+            ic.PreRenderFactor = Value
         End If
     End Sub
 
@@ -352,14 +352,14 @@ Partial Public Class Model
 
     Public Shadows Property BackgroundImage() As System.Drawing.Image
         Get
-            Return pobjRender.BackgroundImage
+            Return mrenSourceRender.BackgroundImage
         End Get
         Set(ByVal Value As System.Drawing.Image)
             ' The image is held only by the renderer and is drawn straight away.
-            pobjRender.BackgroundImage = Value
+            mrenSourceRender.BackgroundImage = Value
 
-            pobjRender.RenderModel(ActionType)
-            InvalidateModel(SelectionRectangle)
+            mrenSourceRender.RenderModel(mrctModelRect)
+            d608439917c47866(hr)
         End Set
     End Property
 
@@ -388,8 +388,11 @@ Partial Public Class Model
         ' so the first move's delta is measured from there.
         mlast = mdown
 
+        'Add shapes, lines or pivots in the interactive modes
+        If mInteractiveMode <> InteractiveModeEnum.None Then jr(e)
+
         'Sets the marker for the start of the selection rectangle
-        If Me.MultiSelect Then
+        If Me.DragSelect Then
             ' The selection marker stays in client coordinates, matching the e.X and e.Y used when
             ' the rectangle is drawn in OnMouseMove.
             mobjNewMouse = New Point(e.X, e.Y)
@@ -402,37 +405,37 @@ Partial Public Class Model
 
         'Perform an OnMouseDown Line action
         If mdownline IsNot Nothing Then
-            LineMouseDownAction()
+            CreateLineSelectList()
         End If
 
         'Perform an OnMouseDown Shape action
         If mdownitem IsNot Nothing Then
-            ShapeMouseDownAction()
+            CreateShapeSelectList()
         End If
 
-        If mActionStyle = Model.ActionStyleEnum.Wireframe Then
+        If d228e0b071bd6b3a = Model.ActionStyleEnum.Wireframe Then
             If mdownline IsNot Nothing OrElse mdownitem IsNot Nothing Then
                 ' The render template and lock exist only when a line or shape was pressed.
                 ' OnMouseUp unlocks only if Locked is set.
-                CreateRenderTemplate()
-                pobjRender.Lock()
+                DragList()
+                mrenSourceRender.Lock()
             End If
         End If
 
         ' Records whether undo was already suspended before this press. OnMouseUp resumes the
         ' stack only if this flag is False, so a drag never lifts a suspension that was set from
         ' outside.
-        UndoStack.mblnInternalSuspend = UndoStack.IsSuspended
-        UndoStack.SuspendUndo()
+        mobjAction.mblnInternalSuspend = mobjAction.IsSuspended
+        mobjAction.SuspendUndo()
 
         'Starts a timer to track if the mouse has become inactive
         'or is hovering
-        If TrackMouse Then
+        If DragScroll Then
             ' The 500 ms timer is a System.Timers.Timer with no SynchronizingObject set, so
             ' OnSyncEvent runs on a thread-pool thread. mscroll keeps the scroll position at the
             ' press for later comparison.
             msyncTimer = New System.Timers.Timer(500)
-            AddHandler msyncTimer.Elapsed, AddressOf OnSyncEvent
+            AddHandler msyncTimer.Elapsed, AddressOf mobjTimer_Elapsed
             msyncTimer.Start()
             mscroll = MyBase.AutoScrollPosition
         End If
@@ -451,7 +454,7 @@ Partial Public Class Model
         mobjLastMouseEventArgs = e
 
         'Raises mouse enter or mouse leave events if necessary
-        CheckMouseEvents(e)
+        ModelMouseMove(e)
 
         Dim intX As Integer
         Dim intY As Integer
@@ -462,12 +465,12 @@ Partial Public Class Model
         Select Case e.Button
             Case MouseButtons.None
                 'Checks for a reroute of a pivot or line and hilites the connection
-                MouseOver(e)
+                SetHoverCursor(e)
             Case MouseButtons.Left
-                If mobjPivotEdit IsNot Nothing Then
-                    If mobjPivotEdit.AllowMove = True Then
+                If mobjSelectedPivot IsNot Nothing Then
+                    If mobjSelectedPivot.AllowMove = True Then
                         'DragPivot from one line to another link
-                        DragLink(e)
+                        SetPivotCursor(e)
                     End If
                 End If
 
@@ -485,25 +488,25 @@ Partial Public Class Model
                     If mdownitem IsNot Nothing Then
                         If Not (intX = 0) OrElse Not (intY = 0) Then
                             'Calculate mod keys
-                            blnMod = (Control.ModifierKeys = Keys.Shift) And (mobjHandleType = Shape.HandleType.TopLeft Or mobjHandleType = Shape.HandleType.TopRight Or mobjHandleType = Shape.HandleType.BottomLeft Or mobjHandleType = Shape.HandleType.BottomRight)
+                            blnMod = (Control.ModifierKeys = Keys.Shift) And (hm = Shape.HandleType.TopLeft Or hm = Shape.HandleType.TopRight Or hm = Shape.HandleType.BottomLeft Or hm = Shape.HandleType.BottomRight)
 
                             ' blnMod is only set when Shift alone is held on a corner handle. Edge
                             ' handles always scale with blnMod False.
-                            If mActionStyle = Model.ActionStyleEnum.Wireframe Then
+                            If d228e0b071bd6b3a = Model.ActionStyleEnum.Wireframe Then
                                 'Offset Wireframe shapes
-                                If mobjHandleType = Shape.HandleType.None Then
+                                If hm = Shape.HandleType.None Then
                                     ' A move uses the delta, while scaling takes the absolute
                                     ' pointer position and the pressed handle.
-                                    OffsetWireframe(intX, intY)
+                                    jl(intX, intY)
                                 Else
                                     'Scale wireframe shapes
 
                                     'Calculate some scaling bounds parameters
-                                    ScaleWireFrame(ptScreen.X, ptScreen.Y, mobjHandleType, blnMod, mdownitem)
+                                    ea098db871d87130(ptScreen.X, ptScreen.Y, hm, blnMod, mdownitem)
                                 End If
                             Else
                                 'Perform normal offset for realtime dragging
-                                OffsetRealtime(e, intX, intY, blnMod)
+                                OffsetList(e, intX, intY, blnMod)
                             End If
                         End If
                     ElseIf mdownline IsNot Nothing Then
@@ -512,28 +515,28 @@ Partial Public Class Model
                         mdownline.SuspendDock()
                         'Perform an offset action for a selected line
 
-                        If mobjPivotEdit Is Nothing Then
+                        If mobjSelectedPivot Is Nothing Then
                             If Not (intX = 0) OrElse Not (intY = 0) Then
                                 'Only offset if a two points or more or yet to be created
-                                DraggedPivotMove(intX, intY)
+                                jk(intX, intY)
                             End If
                         End If
 
                         'Moves the pivot to the correct location
-                        If mobjPivotEdit IsNot Nothing AndAlso mobjPivotEdit.AllowMove Then
+                        If mobjSelectedPivot IsNot Nothing AndAlso mobjSelectedPivot.AllowMove Then
                             'Drag the Pivot to the new location
-                            If Not mobjPivotEdit.Location.X = ptScreen.X OrElse Not mobjPivotEdit.Location.Y = ptScreen.Y Then
+                            If Not mobjSelectedPivot.Location.X = ptScreen.X OrElse Not mobjSelectedPivot.Location.Y = ptScreen.Y Then
                                 ' A dragged pivot loses its centre anchor and any dock, so it
                                 ' stays at the pointer position given to MovePivot.
-                                If mobjPivotEdit.Anchor = Pivot.AnchorEnum.LineCentre OrElse mobjPivotEdit.Anchor = Pivot.AnchorEnum.PivotCentre Then
-                                    mobjPivotEdit.Anchor = Pivot.AnchorEnum.None
+                                If mobjSelectedPivot.Anchor = Pivot.AnchorEnum.LineCentre OrElse mobjSelectedPivot.Anchor = Pivot.AnchorEnum.PivotCentre Then
+                                    mobjSelectedPivot.Anchor = Pivot.AnchorEnum.None
                                 End If
 
-                                If Not mobjPivotEdit.Dock = Pivot.DockEnum.None Then
-                                    mobjPivotEdit.Dock = Pivot.DockEnum.None
+                                If Not mobjSelectedPivot.Dock = Pivot.DockEnum.None Then
+                                    mobjSelectedPivot.Dock = Pivot.DockEnum.None
                                 End If
 
-                                MovePivot(mdownline, mobjPivotEdit, ptScreen.X, ptScreen.Y)
+                                jm(mdownline, mobjSelectedPivot, ptScreen.X, ptScreen.Y)
                             End If
                         End If
                         mdownline.ResumeDock()
@@ -541,22 +544,22 @@ Partial Public Class Model
                 End If
 
 
-                If mdownitem Is Nothing AndAlso mdownline Is Nothing AndAlso mobjAnnotationEdit Is Nothing AndAlso Me.MultiSelect Then
+                If mdownitem Is Nothing AndAlso mdownline Is Nothing AndAlso mobjAnnotationEdit Is Nothing AndAlso Me.DragSelect Then
                     'Draw a selection rectangle if then mouse is down and not
                     'over an object
-                    pobjRender.SelectionRectangle = New Rectangle(mobjNewMouse, New Size(e.X - mobjNewMouse.X, e.Y - mobjNewMouse.Y))
+                    mrenSourceRender.SelectionRectangle = New Rectangle(mobjNewMouse, New Size(e.X - mobjNewMouse.X, e.Y - mobjNewMouse.Y))
 
                     ' The size can be negative when dragging up or left. For example, a start of
                     ' (200,150) and a pointer at (120,170) give a size of (-80,20), which is
                     ' passed to the selection as it is.
                     If Control.ModifierKeys = Keys.Shift Then
-                        SelectMulti(pobjRender.SelectionRectangle)
+                        SelectMulti(mrenSourceRender.SelectionRectangle)
                     Else
-                        [Select](pobjRender.SelectionRectangle)
+                        js(mrenSourceRender.SelectionRectangle) : bcac159b11826792(mrenSourceRender.SelectionRectangle)
                     End If
 
-                    pobjRender.RenderModel(ActionType)
-                    InvalidateModel(SelectionRectangle)
+                    mrenSourceRender.RenderModel(mrctModelRect)
+                    d608439917c47866(hr)
                 End If
                 ' Updated only while the left button is down, so hover moves do not shift the drag
                 ' origin.
@@ -575,12 +578,12 @@ Partial Public Class Model
 
 
 
-        If mActionStyle = Model.ActionStyleEnum.Wireframe Then
+        If d228e0b071bd6b3a = Model.ActionStyleEnum.Wireframe Then
             ' The outline is cleared and the renderer unlocked before any rendering in this
             ' method.
-            pobjRender.ActionPath = Nothing
-            If pobjRender.Locked Then
-                pobjRender.Unlock()
+            mrenSourceRender.ActionPath = Nothing
+            If mrenSourceRender.Locked Then
+                mrenSourceRender.Unlock()
             End If
         End If
 
@@ -589,27 +592,27 @@ Partial Public Class Model
         'on the rearend
         If mdownitem Is Nothing AndAlso mdownline Is Nothing AndAlso mobjAnnotationEdit Is Nothing Then
             'Selects all the pivots or shapes that fall within the selection rectangle
-            If Me.MultiSelect Then
-                pobjRender.SelectionRectangle = New Rectangle
+            If Me.DragSelect Then
+                mrenSourceRender.SelectionRectangle = New Rectangle
 
                 ' In wireframe mode the cleared rectangle is drawn by the render near the end of
                 ' the wireframe block.
-                If mActionStyle = Model.ActionStyleEnum.Realtime Then
-                    pobjRender.RenderModel(ActionType)
-                    InvalidateModel(SelectionRectangle)
+                If d228e0b071bd6b3a = Model.ActionStyleEnum.Realtime Then
+                    mrenSourceRender.RenderModel(mrctModelRect)
+                    d608439917c47866(hr)
                 End If
             End If
         End If
 
-        If Not mobjPivotEdit Is Nothing Then
-            EndPivotDrag()
+        If Not mobjSelectedPivot Is Nothing Then
+            DockSelectedPivot()
         End If
 
         ' Remembers the line under the press for the following pivot drag, even when it is
         ' Nothing.
-        mlnkPivotDragSource = mdownline
+        ff5ad9d513b08229 = mdownline
 
-        If mActionStyle = Model.ActionStyleEnum.Wireframe Then
+        If d228e0b071bd6b3a = Model.ActionStyleEnum.Wireframe Then
             ' In wireframe mode only the outline moved while dragging. The real offset is
             ' therefore measured once, from the press point to the release point, not from mlast.
             ' For example, a press at (40,40) and a release at (65,30) give one offset of
@@ -621,10 +624,10 @@ Partial Public Class Model
             intY = ptLocal.Y - mdown.Y
 
             'Move the pivot or shape
-            pobjRender.SuspendRender()
+            mrenSourceRender.SuspendRender()
             ' Rendering is suspended while every item in the template is offset or scaled. The
             ' model is then rendered once after ResumeRender.
-            ShapeOffset = True
+            ht = True
             If Not (mdownline Is Nothing) Then
                 ' Restores visibility of the pressed line and shape before the final render.
                 mdownline.Visible = True
@@ -637,10 +640,10 @@ Partial Public Class Model
                 ' mlast holds the last dragged position, so a drag that ends back on the press
                 ' point counts as no movement. Nothing is applied and no undo point is added.
                 If Not mlast.Equals(mdown) Then
-                    If Not mrentemplate Is Nothing Then
-                        If mrentemplate.Type = RenderList.RenderListType.Shapes Then
-                            For Each itmItem In mrentemplate
-                                If mobjHandleType = Shape.HandleType.None Then
+                    If Not hl Is Nothing Then
+                        If hl.Type = RenderList.RenderListType.Shapes Then
+                            For Each itmItem In hl
+                                If hm = Shape.HandleType.None Then
                                     If itmItem.AllowMove Then
                                         itmItem.Offset(intX, intY)
                                         itmItem.Update()
@@ -650,14 +653,14 @@ Partial Public Class Model
                                         ' mscaleinfo is filled in by ScaleWireFrame during the
                                         ' drag. The offset passed here is the distance from its
                                         ' origin (ox,oy) to its destination (dx,dy).
-                                        itmItem.Scale(mscaleinfo.sx, mscaleinfo.sy, mscaleinfo.dx - mscaleinfo.ox, mscaleinfo.dy - mscaleinfo.oy)
+                                        itmItem.Scale(hs.sx, hs.sy, hs.dx - hs.ox, hs.dy - hs.oy)
                                     End If
                                 End If
                             Next
-                        ElseIf mobjPivotEdit Is Nothing Then
+                        ElseIf mobjSelectedPivot Is Nothing Then
 
                             'Move a line
-                            For Each linLine In mrentemplate
+                            For Each linLine In hl
                                 OnLineMove(linLine)
                             Next
                         End If
@@ -665,10 +668,10 @@ Partial Public Class Model
                 End If
             End If
 
-            ShapeOffset = False
-            pobjRender.ResumeRender()
-            pobjRender.RenderModel(ActionType)
-            InvalidateModel(SelectionRectangle)
+            ht = False
+            mrenSourceRender.ResumeRender()
+            mrenSourceRender.RenderModel(mrctModelRect)
+            d608439917c47866(hr)
 
         End If
 
@@ -683,8 +686,8 @@ Partial Public Class Model
         End If
 
 
-        If Not mobjPivotEdit Is Nothing Then
-            OnPivotMouseUp(mobjPivotEdit, e)
+        If Not mobjSelectedPivot Is Nothing Then
+            OnPivotMouseUp(mobjSelectedPivot, e)
         End If
         If Not mobjAnnotationEdit Is Nothing Then
             OnAnnotationMouseUp(mobjAnnotationEdit, e)
@@ -695,7 +698,7 @@ Partial Public Class Model
         End If
 
         ' Stops and disposes the timer created in OnMouseDown.
-        If TrackMouse Then
+        If DragScroll Then
             MouseTrackEnd()
             msyncTimer.Stop()
             CType(msyncTimer, System.ComponentModel.Component).Dispose()
@@ -703,26 +706,26 @@ Partial Public Class Model
 
         ' Resumes undo only if this press suspended it, then clears the flag for the next press.
         ' The undo points below are added only after the stack is resumed.
-        If Not UndoStack.mblnInternalSuspend Then
-            UndoStack.ResumeUndo()
+        If Not mobjAction.mblnInternalSuspend Then
+            mobjAction.ResumeUndo()
         End If
-        UndoStack.mblnInternalSuspend = False
+        mobjAction.mblnInternalSuspend = False
 
         'Add the Undo Stack
         If Not mlast.Equals(mdown) Then
-            If Not mrentemplate Is Nothing Then
-                If mrentemplate.Type = RenderList.RenderListType.Shapes Then
-                    For Each itmItem In mrentemplate
-                        If mobjHandleType = Shape.HandleType.None Then
-                            UndoStack.Add(itmItem, UndoPoint.UndoActionEnum.Edit, "Shape Move")
+            If Not hl Is Nothing Then
+                If hl.Type = RenderList.RenderListType.Shapes Then
+                    For Each itmItem In hl
+                        If hm = Shape.HandleType.None Then
+                            mobjAction.Add(itmItem, UndoPoint.UndoActionEnum.Edit, "Shape Move")
                         Else
-                            UndoStack.Add(itmItem, UndoPoint.UndoActionEnum.Edit, "Shape Resize")
+                            mobjAction.Add(itmItem, UndoPoint.UndoActionEnum.Edit, "Shape Resize")
                         End If
                     Next
                 Else
                     'Move a line
-                    For Each linLine In mrentemplate
-                        UndoStack.Add(linLine, UndoPoint.UndoActionEnum.Edit, "Line Move")
+                    For Each linLine In hl
+                        mobjAction.Add(linLine, UndoPoint.UndoActionEnum.Edit, "Line Move")
                     Next
                 End If
             End If
@@ -734,12 +737,12 @@ Partial Public Class Model
 
         mlast = New Point
         mdown = New Point
-        mrentemplate = Nothing
+        hl = Nothing
         mscroll = New Point
         mobjLastMouseEventArgs = Nothing
 
         ' Ends any drag-scroll mode. OnMouseUp is the only place shown that restores normal mode.
-        SyncMode = Model.SyncModeEnum.SyncModeNormal
+        mSyncMode = Model.SyncModeEnum.SyncModeNormal
     End Sub
 
     Protected Overrides Sub OnClick(ByVal e As System.EventArgs)
@@ -752,8 +755,8 @@ Partial Public Class Model
             OnLineClick(mdownline)
         End If
 
-        If Not mobjPivotEdit Is Nothing Then
-            OnPivotClick(mobjPivotEdit)
+        If Not mobjSelectedPivot Is Nothing Then
+            OnPivotClick(mobjSelectedPivot)
         End If
 
         If Not mobjAnnotationEdit Is Nothing Then
@@ -779,8 +782,8 @@ Partial Public Class Model
         End If
 
 
-        If Not mobjPivotEdit Is Nothing Then
-            OnPivotDoubleClick(mobjPivotEdit)
+        If Not mobjSelectedPivot Is Nothing Then
+            OnPivotDoubleClick(mobjSelectedPivot)
         End If
 
 
@@ -800,13 +803,13 @@ Partial Public Class Model
         Dim dicEntry As DictionaryEntry
 
         'Update all the lines an shapes
-        For Each dicEntry In mdicLines
+        For Each dicEntry In mobjLines
             ' Lines are updated before shapes are refreshed. The render lists are then rebuilt
             ' from the updated objects before rendering.
             CType(dicEntry.Value, Line).Update()
         Next
 
-        For Each dicEntry In mdicShapes
+        For Each dicEntry In mobjShapes
             CType(dicEntry.Value, Shape).Refresh()
         Next
 
@@ -814,24 +817,24 @@ Partial Public Class Model
         CheckDrawPivots()
         CheckDrawAnnotations()
 
-        CreateShapeRenderList(ActionType)
-        CreateLineRenderList(ActionType)
+        CreateShapeRenderList(mrctModelRect)
+        CreateLineRenderList(mrctModelRect)
 
-        pobjRender.RenderModel(ActionType)
+        mrenSourceRender.RenderModel(mrctModelRect)
         MyBase.Refresh()
     End Sub
 
     Public Overloads Overrides Property BackColor() As System.Drawing.Color
         Get
-            Return pobjRender.BackColor
+            Return mrenSourceRender.BackColor
         End Get
         Set(ByVal Value As System.Drawing.Color)
             ' The base colour is set as well as the renderer's. The getter reads back from the
             ' renderer.
             MyBase.BackColor = Value
-            pobjRender.BackColor = Value
-            pobjRender.RenderModel(ActionType)
-            InvalidateModel(SelectionRectangle)
+            mrenSourceRender.BackColor = Value
+            mrenSourceRender.RenderModel(mrctModelRect)
+            d608439917c47866(hr)
         End Set
     End Property
 
@@ -842,34 +845,34 @@ Partial Public Class Model
         ' Tab is handled first. Its result is returned, so when TabSelect returns False the key
         ' continues through normal processing.
         If msg.Msg = WM_KEYDOWN AndAlso keyData = Keys.Tab Then
-            Return TabSelect()
+            Return SelectNextShape()
         End If
 
         'Undo
         If msg.Msg = WM_KEYDOWN AndAlso keyData = (Keys.Control Or Keys.Z) Then
             ' mblnUndo stays True while the stack is replayed between SuspendModel and
             ' ResumeModel. Selection is cleared because restored items may no longer match it.
-            mblnUndo = True
+            hu = True
             SuspendModel()
-            UndoStack.Undo(mdicShapes, mdicLines)
-            SelectShapes(False, Nothing)
-            SelectLines(False, Nothing)
+            mobjAction.Undo(mobjShapes, mobjLines)
+            ClearShapeSelection(False, Nothing)
+            ClearLineSelection(False, Nothing)
             ResumeModel()
             Refresh()
-            mblnUndo = False
+            hu = False
             Return True
         End If
 
         'Redo
         If msg.Msg = WM_KEYDOWN And keyData = (Keys.Control Or Keys.Y) Then
-            UndoStack.Redo(mdicShapes, mdicLines)
+            mobjAction.Redo(mobjShapes, mobjLines)
             Return True
         End If
 
         ' Delete is checked before the text-editing keys. In DeleteShapesLines mode it deletes the
         ' selection even while text is being edited.
         If msg.Msg = WM_KEYDOWN AndAlso keyData = Keys.Delete AndAlso mDeleteMode = Model.DeleteModeEnum.DeleteShapesLines Then
-            DeleteSelected(False, True)
+            b566247fc0a3f06c(False, True)
             Return True
         End If
 
@@ -878,7 +881,7 @@ Partial Public Class Model
             ' Enter ends text editing. The cursor timer is stopped and the edited object
             ' deselected before the reference is dropped.
             If msg.Msg = WM_KEYDOWN And keyData = Keys.Enter Then
-                mobjCursorTimer.Enabled = False
+                be0905729e73ee83.Enabled = False
                 mobjTextEdit.Selected = False
                 mobjTextEdit = Nothing
                 Return True
@@ -912,14 +915,14 @@ Partial Public Class Model
 
             ' Backspace and Delete stop the cursor timer, and the arrow keys do not.
             If msg.Msg = WM_KEYDOWN And keyData = Keys.Back Then
-                mobjCursorTimer.Enabled = False
+                be0905729e73ee83.Enabled = False
                 mobjTextEdit.SendBackSpace()
                 UpdateTextEdit(mobjTextEdit)
                 Return True
             End If
 
             If msg.Msg = WM_KEYDOWN And keyData = Keys.Delete Then
-                mobjCursorTimer.Enabled = False
+                be0905729e73ee83.Enabled = False
                 mobjTextEdit.SendDelete()
                 UpdateTextEdit(mobjTextEdit)
                 Return True

@@ -16,37 +16,23 @@ Partial Public Class Model
     Private OffsetY As Integer = 16
 
     'Private declarations
-    Friend WithEvents mobjShapes As New Shapes
-    Friend WithEvents mobjLines As New Lines
-    Private mobjGroups As New Grouping
     Friend WithEvents mobjAction As New Editing.UndoList
 
     'Scroll timer
-    Private mobjTimer As New System.Timers.Timer
+    Private msyncTimer As New System.Timers.Timer
 
     'Handle types
-    Private mthdHandleType As Shape.HandleType = Shape.HandleType.None
 
     'Carets
-    Private mobjAnnoCaret As New Editing.Caret
 
     'Tools
-    Private mactStyle As ActionStyleEnum = ActionStyleEnum.Realtime
-    Private mintMode As InteractiveModeEnum = InteractiveModeEnum.None
-    Private mintDeleteMode As DeleteModeEnum = DeleteModeEnum.None
 
     'Private render variables
     Private mrenSourceRender As New Render
 
     'Private renderlist variables
-    Private mrctModelRect As Rectangle
-    Private mrctViewRect As Rectangle
 
-    Private mblnDragScroll As Boolean = True
-    Private mblnDragSelect As Boolean = True
-    Private mblnShowTooltips As Boolean = True
 
-    Private mintModelSyncMode As SyncModeEnum = SyncModeEnum.SyncModeNormal
 
 #Region " Windows Form Designer generated code "
 
@@ -84,9 +70,9 @@ Partial Public Class Model
 
             If Not (components Is Nothing) Then
                 components.Dispose()
-                If Not (mobjLicense Is Nothing) Then
-                    mobjLicense.Dispose()
-                End If
+            End If
+            If Not (mobjLicense Is Nothing) Then
+                mobjLicense.Dispose()
             End If
 
         End If
@@ -115,7 +101,7 @@ Partial Public Class Model
 
     End Sub
 
-    Private Function ModelToString(ByVal doc As Boolean) As String
+    Private Function SerializeModel(ByVal doc As Boolean) As String
         'Create document declaration
         Dim elmRender, elmElement As XmlElement
         Dim nodDeclare As XmlNode
@@ -127,14 +113,14 @@ Partial Public Class Model
         Dim elmModel As XmlElement = docXml.CreateElement("Model")
         ' CInt on a Boolean gives -1 for True and 0 for False, so flags are stored as "-1" or
         ' "0"; CType of those strings back to Boolean restores them.
-        elmModel.SetAttribute("AlignGrid", CInt(mblnAlignGrid).ToString)
+        elmModel.SetAttribute("AlignGrid", CInt(mAlignGrid).ToString)
         ' Colours are stored as signed ARGB integers, e.g. opaque white is -1, and
         ' Color.FromArgb restores them.
         elmModel.SetAttribute("BackColor", mrenSourceRender.BackColor.ToArgb.ToString)
-        elmModel.SetAttribute("ActionStyle", CInt(mactStyle).ToString)
-        elmModel.SetAttribute("DragScroll", CInt(mblnDragScroll).ToString)
-        elmModel.SetAttribute("DragSelect", CInt(mblnDragSelect).ToString)
-        elmModel.SetAttribute("ShowTooltips", CInt(mblnShowTooltips).ToString)
+        elmModel.SetAttribute("ActionStyle", CInt(d228e0b071bd6b3a).ToString)
+        elmModel.SetAttribute("DragScroll", CInt(mDragScroll).ToString)
+        elmModel.SetAttribute("DragSelect", CInt(mDragSelect).ToString)
+        elmModel.SetAttribute("ShowTooltips", CInt(hx).ToString)
         ' The version and class are written as fixed values; FromString does not read them.
         elmModel.SetAttribute("Version", "3.6")
         elmModel.SetAttribute("Class", "Model")
@@ -148,7 +134,7 @@ Partial Public Class Model
         elmRender.SetAttribute("CompositingQuality", CInt(mrenSourceRender.CompositingQuality).ToString)
         elmRender.SetAttribute("InterpolationMode", CInt(mrenSourceRender.InterpolationMode).ToString)
         elmRender.SetAttribute("PixelOffsetMode", CInt(mrenSourceRender.PixelOffsetMode).ToString)
-        elmRender.SetAttribute("Zoom", mrenSourceRender.Zoom.ToString)
+        elmRender.SetAttribute("Zoom", Me.Zoom.ToString)
 
         elmElement = docXml.CreateElement("ShadowOffset")
         elmElement.SetAttribute("X", mrenSourceRender.ShadowOffset.X.ToString)
@@ -167,7 +153,7 @@ Partial Public Class Model
             ' matches the order FromString needs to rebuild them.
             elmModel.InnerXml &= mobjShapes.Serialize
             elmModel.InnerXml &= mobjLines.Serialize
-            elmModel.InnerXml &= mobjGroups.Serialize
+            elmModel.InnerXml &= mGrouping.Serialize
         End If
 
         'Return the rendered xmlelement
@@ -175,7 +161,7 @@ Partial Public Class Model
 
     End Function
 
-    Private Sub FromString(ByVal xml As String, ByVal doc As Boolean)
+    Private Sub DeserializeModel(ByVal xml As String, ByVal doc As Boolean)
 
         ' Any statement that fails is skipped and loading carries on, so a missing or
         ' malformed attribute or node leaves that setting at its current value instead of
@@ -225,9 +211,9 @@ Partial Public Class Model
         Me.ActionStyle = CInt(elmModel.Attributes.GetNamedItem("ActionStyle").Value)
 
         ' These three attributes are optional and keep their current values when absent.
-        If Not (elmModel.Attributes.GetNamedItem("DragScroll") Is Nothing) Then mblnDragScroll = CType(elmModel.Attributes.GetNamedItem("DragScroll").InnerText, Boolean)
-        If Not (elmModel.Attributes.GetNamedItem("DragSelect") Is Nothing) Then mblnDragSelect = CType(elmModel.Attributes.GetNamedItem("DragSelect").InnerText, Boolean)
-        If Not (elmModel.Attributes.GetNamedItem("ShowTooltips") Is Nothing) Then mblnShowTooltips = CType(elmModel.Attributes.GetNamedItem("ShowTooltips").InnerText, Boolean)
+        If Not (elmModel.Attributes.GetNamedItem("DragScroll") Is Nothing) Then mDragScroll = CType(elmModel.Attributes.GetNamedItem("DragScroll").InnerText, Boolean)
+        If Not (elmModel.Attributes.GetNamedItem("DragSelect") Is Nothing) Then mDragSelect = CType(elmModel.Attributes.GetNamedItem("DragSelect").InnerText, Boolean)
+        If Not (elmModel.Attributes.GetNamedItem("ShowTooltips") Is Nothing) Then hx = CType(elmModel.Attributes.GetNamedItem("ShowTooltips").InnerText, Boolean)
 
         elmRender = elmModel.SelectSingleNode("./Render")
         mrenSourceRender.GridColor = Color.FromArgb(CInt(elmRender.Attributes.GetNamedItem("GridColor").InnerText))
@@ -250,7 +236,7 @@ Partial Public Class Model
         nodElement = docXml.SelectSingleNode("//Grouping")
         ' Groups are built after shapes because they take the shape collection, and they are
         ' loaded whether or not doc is True.
-        mobjGroups = New Grouping(nodElement.OuterXml, mobjShapes)
+        mGrouping = New Grouping(nodElement.OuterXml, mobjShapes)
 
     End Sub
 
@@ -260,12 +246,12 @@ Partial Public Class Model
 
         ' While an annotation is being edited, typed characters go to it and the key press is
         ' marked handled; the base handler still runs.
-        If Not (mobjEditAnnotation Is Nothing) Then
-            If mobjEditAnnotation.AllowEdit = True Then
+        If Not (mobjTextEdit Is Nothing) Then
+            If mobjTextEdit.AllowEdit = True Then
                 ' The caret is turned off before the character is sent.
-                mobjAnnoCaret.Enabled = False
-                mobjEditAnnotation.SendCharacter(e.KeyChar)
-                InvalidateAnnotation(mobjEditAnnotation)
+                be0905729e73ee83.Enabled = False
+                mobjTextEdit.SendCharacter(e.KeyChar)
+                UpdateTextEdit(mobjTextEdit)
                 e.Handled = True
             End If
         End If
@@ -276,18 +262,18 @@ Partial Public Class Model
     Protected Overrides Sub OnLayout(ByVal levent As System.Windows.Forms.LayoutEventArgs)
         ' The rectangles are updated before the base class raises Layout, so Layout handlers
         ' see the new sizes.
-        UpdateRenderRectWithoutPrerenderMargin()
-        UpdateModelRect()
+        jn()
+        jo()
 
         MyBase.OnLayout(levent)
     End Sub
 
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
         'Assign a surface to the model
-        UpdateViews()
+        jq()
 
         'Render the image - draw to the screen
-        RenderView(e.ClipRectangle)
+        d608439917c47866(e.ClipRectangle)
 
         MyBase.OnPaint(e)
 
@@ -318,7 +304,7 @@ Partial Public Class Model
             mrenSourceRender.DecorationPath.Transform(renMatrix)
 
             mrenSourceRender.RenderModel(mrctModelRect)
-            RenderView(mrctViewRect)
+            d608439917c47866(hr)
 
         End If
 
@@ -344,7 +330,7 @@ Partial Public Class Model
             mrenSourceRender.DecorationPath = New Drawing2D.GraphicsPath
             With mrenSourceRender.DecorationPath
                 .AddPath(mobjDragShape.GraphicsPath, False)
-                ptDragMouse = ModelPointFromViewPoint(ptMouse.X, ptMouse.Y)
+                ptDragMouse = jt(ptMouse.X, ptMouse.Y)
 
                 'Translate the shape to the zero co-ords for scaling and rotation
                 Dim rctBounds As Rectangle
@@ -378,7 +364,7 @@ Partial Public Class Model
             mrenSourceRender.DecorationPath.Dispose()
             mrenSourceRender.DecorationPath = Nothing
             mrenSourceRender.RenderModel(mrctModelRect)
-            RenderView(mrctViewRect)
+            d608439917c47866(hr)
             ptDragMouse = Nothing
 
         End If
@@ -393,7 +379,7 @@ Partial Public Class Model
             mrenSourceRender.DecorationPath.Dispose()
             mrenSourceRender.DecorationPath = Nothing
             mrenSourceRender.RenderModel(mrctModelRect)
-            RenderView(mrctViewRect)
+            d608439917c47866(hr)
             ptDragMouse = Nothing
 
         End If
@@ -405,10 +391,10 @@ Partial Public Class Model
 
         ' While suspended only redrawing is skipped; the event is still raised and the undo
         ' point still recorded.
-        If Not mblnSuspended Then
-            CreateLineRenderList(mrctViewRect)
+        If Not mSuspended Then
+            CreateLineRenderList(hr)
             mrenSourceRender.RenderModel(mrctModelRect)
-            RenderView(mrctViewRect)
+            d608439917c47866(hr)
         End If
 
         OnLineAdded(e)
@@ -424,10 +410,10 @@ Partial Public Class Model
 
     Private Sub mobjLines_LineRemoved(ByVal e As Object) Handles mobjLines.LineRemoved
 
-        If Not mblnSuspended Then
-            CreateLineRenderList(mrctViewRect)
+        If Not mSuspended Then
+            CreateLineRenderList(hr)
             mrenSourceRender.RenderModel(mrctModelRect)
-            RenderView(mrctViewRect)
+            d608439917c47866(hr)
         End If
 
         OnLineRemoved(e)
@@ -449,7 +435,7 @@ Partial Public Class Model
 
     Private Sub mobjLines_LineInvalid(ByVal e As Object, ByVal areaInvalidated As System.Drawing.Rectangle) Handles mobjLines.LineInvalid
         mrenSourceRender.RenderModel(mrctModelRect)
-        RenderView(mrctViewRect)
+        d608439917c47866(hr)
 
         OnLineInvalid(e)
 
@@ -459,7 +445,7 @@ Partial Public Class Model
 
     Private Sub mobjLines_LineSelectedChanged(ByVal e As Object) Handles mobjLines.LineSelectedChanged
         mrenSourceRender.RenderModel(mrctModelRect)
-        RenderView(mrctViewRect)
+        d608439917c47866(hr)
 
         OnLineSelectedChanged(e)
 
@@ -500,7 +486,7 @@ Partial Public Class Model
 
     Private Sub mobjShapes_ShapeInvalid(ByVal e As Object, ByVal areaInvalidated As System.Drawing.Rectangle) Handles mobjShapes.ShapeInvalid
         mrenSourceRender.RenderModel(mrctModelRect)
-        RenderView(mrctViewRect)
+        d608439917c47866(hr)
 
         OnShapeInvalid(e)
 
@@ -511,10 +497,10 @@ Partial Public Class Model
 
     Private Sub mobjShapes_ShapeSelectedChanged(ByVal e As Object) Handles mobjShapes.ShapeSelectedChanged
         ' The selection is gathered before rendering, so the frame drawn next shows it.
-        SelectShapes()
+        CreateShapeSelectList()
 
         mrenSourceRender.RenderModel(mrctModelRect)
-        RenderView(mrctViewRect)
+        d608439917c47866(hr)
 
         OnShapeSelectedChanged(e)
 
@@ -538,14 +524,14 @@ Partial Public Class Model
 
         ' Connected lines are removed even while suspended; only the redraw depends on
         ' mblnSuspended.
-        RemoveShapeLines(objShape)
+        eb8e249c23610662(objShape)
 
-        If Not mblnSuspended Then
+        If Not mSuspended Then
 
             'Renders the shape to the image
             CreateShapeRenderList(mrctModelRect)
             mrenSourceRender.RenderModel(mrctModelRect)
-            RenderView(mrctViewRect)
+            d608439917c47866(hr)
 
         End If
 
@@ -555,11 +541,11 @@ Partial Public Class Model
 
     Private Sub mobjShapes_ChangeOrder() Handles mobjShapes.ChangeOrder
         'Updates the order of rendering
-        If Not mblnSuspended Then
+        If Not mSuspended Then
 
             CreateShapeRenderList(mrctModelRect)
             mrenSourceRender.RenderModel(mrctModelRect)
-            RenderView(mrctViewRect)
+            d608439917c47866(hr)
 
         End If
 
@@ -577,7 +563,7 @@ Partial Public Class Model
 
     Private Sub mobjShapes_ShapeMove(ByVal e As Object, ByVal ptOffset As System.Drawing.Point) Handles mobjShapes.ShapeMove
         mrenSourceRender.RenderModel(mrctModelRect)
-        RenderView(mrctViewRect)
+        d608439917c47866(hr)
 
         OnShapeMove(e)
 
@@ -587,7 +573,7 @@ Partial Public Class Model
 
     Private Sub mobjShapes_ShapeResize(ByVal e As Object, ByVal rectOriginal As System.Drawing.Rectangle) Handles mobjShapes.ShapeResize
         mrenSourceRender.RenderModel(mrctModelRect)
-        RenderView(mrctViewRect)
+        d608439917c47866(hr)
 
         OnShapeResize(e)
 
@@ -597,7 +583,7 @@ Partial Public Class Model
 
     Private Sub mobjShapes_ShapeRotate(ByVal e As Object, ByVal originalAngle As Single) Handles mobjShapes.ShapeRotate
         mrenSourceRender.RenderModel(mrctModelRect)
-        RenderView(mrctViewRect)
+        d608439917c47866(hr)
 
         OnShapeRotate(e)
 
@@ -622,32 +608,32 @@ Partial Public Class Model
 #Region " Timer Events "
 
     Private Sub Model_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Leave
-        If Not (mobjInfoTip Is Nothing) Then mobjInfoTip.Selected = False
+        If Not (mobjTextEdit Is Nothing) Then mobjTextEdit.Selected = False
     End Sub
 
-    Private Sub mobjAction_Undone(ByVal point As Aldeno.ERM.Editing.UndoPoint) Handles mobjAction.Undone
+    Private Sub mobjAction_Undone(ByVal point As Aldeno.ERM.Editing.UndoPoint) Handles mobjAction.Undone, mobjAction.Redone
         ' An undo can restore or remove both shapes and lines, so both render lists are
         ' rebuilt.
         CreateShapeRenderList(mrctModelRect)
         CreateLineRenderList(mrctModelRect)
 
         mrenSourceRender.RenderModel(mrctModelRect)
-        RenderView(mrctViewRect)
+        d608439917c47866(hr)
 
     End Sub
 
 
     Private Sub mobjTimer_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs)
         If AutoScroll = True Then
-            If Not (mobjMouseArgs Is Nothing) Then
+            If Not (mobjLastMouseEventArgs Is Nothing) Then
 
                 ' Drag-scrolling happens only when no shape handle is being dragged.
-                If mthdHandleType = Shape.HandleType.None Then
+                If hm = Shape.HandleType.None Then
                     ' SyncViews runs in drag-scroll mode for this call only, and the mode is
                     ' reset to normal afterwards.
-                    mintModelSyncMode = SyncModeEnum.SyncModeDragScroll
-                    SyncViews()
-                    mintModelSyncMode = SyncModeEnum.SyncModeNormal
+                    mSyncMode = SyncModeEnum.SyncModeDragScroll
+                    fb947a2a83db7d59()
+                    mSyncMode = SyncModeEnum.SyncModeNormal
                 End If
 
             End If
@@ -660,24 +646,24 @@ Partial Public Class Model
 #Region " Cursors "
 
     Private Sub SetHoverCursor(ByVal e As System.Windows.Forms.MouseEventArgs)
-        Dim ptModel As Point = ModelPointFromViewPoint(e.X, e.Y)
+        Dim ptModel As Point = jt(e.X, e.Y)
 
         ' When the pointer is over a shape, a selected line at the same point still takes the
         ' line cursor.
         If mobjCurrentShape Is Nothing Then
-            If mobjCurrentLine Is Nothing Then
-                If mobjCurrentAnnotation Is Nothing Then
+            If ffe3c5ab861b6d1e Is Nothing Then
+                If he Is Nothing Then
                     Me.Cursor = Cursors.Default
                 Else
                     Me.Cursor = Cursors.IBeam
                 End If
             Else
-                SetLineCursor(mobjCurrentLine, ptModel)
+                SetPointer(ffe3c5ab861b6d1e, ptModel)
             End If
-        ElseIf Not (mobjCurrentLine Is Nothing) AndAlso mobjCurrentLine.Selected Then
-            SetLineCursor(mobjCurrentLine, ptModel)
+        ElseIf Not (ffe3c5ab861b6d1e Is Nothing) AndAlso ffe3c5ab861b6d1e.Selected Then
+            SetPointer(ffe3c5ab861b6d1e, ptModel)
         Else
-            SetShapeCursor(mobjCurrentShape, ptModel.X, ptModel.Y)
+            SetPointer(mobjCurrentShape, ptModel.X, ptModel.Y)
         End If
     End Sub
 
@@ -693,11 +679,11 @@ Partial Public Class Model
             Exit Sub
         End If
 
-        If mobjCurrentAnnotation Is Nothing OrElse Not mobjStyles.AnnotationDock Then
+        If he Is Nothing OrElse Not ic.AnnotationDock Then
             Dim hdlType As Shape.HandleType
-            Dim ptModel As Point = ModelPointFromViewPoint(e.X, e.Y)
+            Dim ptModel As Point = jt(e.X, e.Y)
             hdlType = Shape.HandleType.None
-            hdlType = mobjCurrentShape.HandleFromPoint(ptModel.X, ptModel.Y, mrenSourceRender.GridSize)
+            hdlType = mobjCurrentShape.GetHandle(ptModel.X, ptModel.Y, mrenSourceRender.GridSize)
 
             Select Case hdlType
                 ' The cursor points away from the handle: the Bottom handle gives PanNorth,
@@ -729,11 +715,11 @@ Partial Public Class Model
         If Not (mobjSelectedPivot.Shape Is mobjCurrentShape) Then
             mobjSelectedPivot.Shape = mobjCurrentShape
             ' After the pivot moves to another shape, the line's handlers are set again.
-            mobjSelectedLine.SetEventHandlers()
+            mdownline.SetEventHandlers()
         End If
 
         ' Without modifier keys a dockable pivot is docked; otherwise only its anchor changes.
-        If mobjSelectedPivot.CanDock And Control.ModifierKeys = Keys.None Then
+        If mobjSelectedPivot.ChangeAnchor And Control.ModifierKeys = Keys.None Then
             mobjSelectedPivot.AutoDocks = False
             If Me.Cursor Is Cursors.PanNorth Then
                 mobjSelectedPivot.Dock = Pivot.DockEnum.Bottom
@@ -745,16 +731,16 @@ Partial Public Class Model
                 mobjSelectedPivot.Dock = Pivot.DockEnum.Right
             ElseIf Me.Cursor Is Cursors.PanNE Then
                 mobjSelectedPivot.Dock = Pivot.DockEnum.Annotation
-                mobjSelectedPivot.DockAnnotation = mobjCurrentAnnotation
+                mobjSelectedPivot.DockAnnotation = he
                 mobjSelectedPivot.Update()
-                mobjSelectedLine.Update()
-                mobjSelectedLine.Invalidate()
+                mdownline.Update()
+                mdownline.Invalidate()
             Else
                 ' The default cursor (PanNW) turns automatic docking back on.
                 mobjSelectedPivot.AutoDocks = True
                 mobjSelectedPivot.Update()
-                mobjSelectedLine.Update()
-                mobjSelectedLine.Invalidate()
+                mdownline.Update()
+                mdownline.Invalidate()
             End If
         ElseIf Me.Cursor Is Cursors.PanNorth Then
             ' Top and bottom sides anchor on X, and left and right sides anchor on Y.
@@ -769,7 +755,7 @@ Partial Public Class Model
             mobjSelectedPivot.Anchor = Pivot.AnchorEnum.Both
         End If
 
-        With mobjSelectedLine
+        With mdownline
             ' When both ends sit on the same shape, the other end's dock is cleared and
             ' automatic docking is turned off for the line.
             If .FirstPivot.Shape Is .LastPivot.Shape Then
@@ -784,7 +770,7 @@ Partial Public Class Model
         End With
 
         mrenSourceRender.RenderModel()
-        RenderView(mrctViewRect)
+        d608439917c47866(hr)
     End Sub
 
 #End Region
@@ -794,11 +780,11 @@ Partial Public Class Model
     Protected Friend Sub CreateShapeRenderList(ByVal objRect As Rectangle)
         Dim objEntry As DictionaryEntry
         Dim objShape As Shape
-        Dim rctRender As Rectangle = GetRenderRectangle(objRect)
+        Dim rctRender As Rectangle = WorkingRectangle(objRect)
 
-        mobjShapeRenderList = New RenderList(RenderList.RenderListType.Shapes)
+        c90fed8eeb0769ef = New RenderList(RenderList.RenderListType.Shapes)
 
-        With mobjShapeRenderList
+        With c90fed8eeb0769ef
             For Each objEntry In mobjShapes
                 objShape = CType(objEntry.Value, Shape)
                 ' Hidden shapes are never listed; selected shapes are listed even outside the
@@ -814,7 +800,7 @@ Partial Public Class Model
             .Sort()
         End With
 
-        mrenSourceRender.ShapeRenderList = mobjShapeRenderList
+        mrenSourceRender.ShapeRenderList = c90fed8eeb0769ef
     End Sub
 
 #End Region

@@ -10,29 +10,29 @@ Partial Public Class Model
     ''' <summary>
     ''' The groups used by the model.
     ''' </summary>
-    Private dcb41ae37e635f36 As Grouping
+    Private mGrouping As New Grouping
 
     ''' <summary>
     ''' The items found under the pointer when the mouse button was pressed.
     ''' </summary>
-    Private a28e7b29a63127a2 As Shape
-    Private a9a2e080cc73c118 As Line
-    Private hb As Annotation
-    Private hc As Image
+    Private mdownitem As Shape
+    Private mdownline As Line
+    Private mobjAnnotationEdit As Annotation
+    Private mobjImageEdit As Image
     ''' <summary>
     ''' hh is the pivot of the pressed line. It is Nothing when the press landed on a shape.
     ''' </summary>
-    Private hh As Pivot
+    Private mobjSelectedPivot As Pivot
 
     ''' <summary>
     ''' The annotation being edited.
     ''' </summary>
-    Private hd As Annotation
+    Private mobjTextEdit As Annotation
 
     ''' <summary>
     ''' The items found under the pointer during the last mouse move.
     ''' </summary>
-    Private a425df50da91b265 As Shape
+    Private mobjCurrentShape As Shape
     Private ffe3c5ab861b6d1e As Line
     Private he As Annotation
     Private a72cfe930e213208 As Pivot
@@ -66,12 +66,12 @@ Partial Public Class Model
     ''' <summary>
     ''' Determines if dragging takes place on a grid.
     ''' </summary>
-    Private hn As Boolean
+    Private mAlignGrid As Boolean
 
     ''' <summary>
     ''' The client rectangle of the window at the start of the drag.
     ''' </summary>
-    Private f6edffe13b1f260b As Rectangle
+    Private mrctModelRect As Rectangle
 
     ''' <summary>
     ''' The cached working rectangle.
@@ -110,7 +110,7 @@ Partial Public Class Model
         a36f28c0096af636 = New RenderList(RenderList.RenderListType.Lines)
 
         'Build a select list
-        enmLines = b3ecd7bbe102184b.GetEnumerator
+        enmLines = mobjLines.GetEnumerator
         Do While enmLines.MoveNext
             dteLines = CType(enmLines.Current, DictionaryEntry)
             objLine = CType(dteLines.Value, Line)
@@ -128,7 +128,7 @@ Partial Public Class Model
             End If
         Loop
 
-        m_sdMain.LineRenderList = a36f28c0096af636
+        mrenSourceRender.LineRenderList = a36f28c0096af636
 
     End Sub
 
@@ -156,12 +156,12 @@ Partial Public Class Model
 
         ' Rendering is suspended so each Selected change does not redraw. One RenderModel follows
         ' the batch.
-        m_sdMain.SuspendRender()
+        mrenSourceRender.SuspendRender()
 
         ht = True
 
         'Loop and create a select list
-        enmShapes = d798747ffb890162.GetEnumerator
+        enmShapes = mobjShapes.GetEnumerator
         Do While enmShapes.MoveNext
             dteShape = CType(enmShapes.Current, DictionaryEntry)
             objShape = CType(dteShape.Value, Shape)
@@ -177,13 +177,13 @@ Partial Public Class Model
 
         Loop
 
-        m_sdMain.ResumeRender()
+        mrenSourceRender.ResumeRender()
         ht = False
 
-        m_sdMain.RenderModel()
+        mrenSourceRender.RenderModel()
 
         'Cache visible rectangle
-        SetWorkingRectangle(hr)
+        d608439917c47866(hr)
 
     End Sub
 
@@ -194,12 +194,12 @@ Partial Public Class Model
         Dim dteLine As DictionaryEntry
         Dim objLine As Line
 
-        m_sdMain.SuspendRender()
+        mrenSourceRender.SuspendRender()
 
         ht = True
 
         'Loop and create a select list
-        enmLines = b3ecd7bbe102184b.GetEnumerator
+        enmLines = mobjLines.GetEnumerator
 
         Do While enmLines.MoveNext
             dteLine = CType(enmLines.Current, DictionaryEntry)
@@ -211,13 +211,13 @@ Partial Public Class Model
             End If
         Loop
 
-        m_sdMain.ResumeRender()
+        mrenSourceRender.ResumeRender()
         ht = False
 
-        m_sdMain.RenderModel()
+        mrenSourceRender.RenderModel()
 
         'Cache visible rectangle
-        SetWorkingRectangle(hr)
+        d608439917c47866(hr)
 
     End Sub
 
@@ -237,7 +237,7 @@ Partial Public Class Model
         hl = New RenderList(RenderList.RenderListType.Shapes)
 
         'Loop and create a select list
-        enmShapes = d798747ffb890162.GetEnumerator
+        enmShapes = mobjShapes.GetEnumerator
         Do While enmShapes.MoveNext
             dteShape = CType(enmShapes.Current, DictionaryEntry)
             objShape = CType(dteShape.Value, Shape)
@@ -259,7 +259,7 @@ Partial Public Class Model
         hl = New RenderList(RenderList.RenderListType.Lines)
 
         'Build a select list
-        enmLines = b3ecd7bbe102184b.GetEnumerator
+        enmLines = mobjLines.GetEnumerator
         Do While enmLines.MoveNext
             dteLine = CType(enmLines.Current, DictionaryEntry)
             objLine = CType(dteLine.Value, Line)
@@ -271,7 +271,7 @@ Partial Public Class Model
 
     End Sub
 
-    Private Function SelectedShapes() As Shapes
+    Private Function GetSelectedShapes() As Shapes
 
         'Create the selected shape list
         Dim enmShapes As IDictionaryEnumerator
@@ -280,7 +280,7 @@ Partial Public Class Model
         Dim dctShapes As New Shapes
 
         'Loop and create a select list
-        enmShapes = d798747ffb890162.GetEnumerator
+        enmShapes = mobjShapes.GetEnumerator
         Do While enmShapes.MoveNext
             dteShape = CType(enmShapes.Current, DictionaryEntry)
             objShape = CType(dteShape.Value, Shape)
@@ -295,7 +295,7 @@ Partial Public Class Model
 
     End Function
 
-    Private Function SelectedLines() As Lines
+    Private Function GetSelectedLines() As Lines
 
         'Create a list of the selected lines
         Dim enmLines As IDictionaryEnumerator
@@ -304,7 +304,7 @@ Partial Public Class Model
         Dim dctLines As New Lines
 
         'Build a select list
-        enmLines = b3ecd7bbe102184b.GetEnumerator
+        enmLines = mobjLines.GetEnumerator
         Do While enmLines.MoveNext
             dteLine = CType(enmLines.Current, DictionaryEntry)
             objLine = CType(dteLine.Value, Line)
@@ -334,7 +334,7 @@ Partial Public Class Model
         Dim objAnnotation As Annotation
         Dim objImage As Image
 
-        objLocation = CanvasLocation(e.X, e.Y)
+        objLocation = jt(e.X, e.Y)
 
         objShape = ShapeFromLocation(objLocation, False)
         objLine = LineFromLocation(objLocation)
@@ -377,7 +377,7 @@ Partial Public Class Model
                 'Select if not 
                 RaiseGroup(objShape, True)
                 objShape.Selected = True
-                d798747ffb890162.BringToFront(objShape)
+                mobjShapes.BringToFront(objShape)
             End If
 
         End If
@@ -409,26 +409,26 @@ Partial Public Class Model
 
         If Not objAnnotation Is Nothing Then
             If objAnnotation.AllowEdit Then
-                hd = objAnnotation
+                mobjTextEdit = objAnnotation
                 Me.StartAnnotationEdit(objLocation)
             End If
         End If
 
         'Save off the pointers made during the down operation
-        If Not hb Is Nothing And a28e7b29a63127a2 Is Nothing Then
+        If Not mobjAnnotationEdit Is Nothing And mdownitem Is Nothing Then
             ' The previously pressed annotation is deselected when the last press hit no shape and
             ' this press is on a different annotation or on none.
-            If Not hb Is objAnnotation Then
-                hb.Selected = False
+            If Not mobjAnnotationEdit Is objAnnotation Then
+                mobjAnnotationEdit.Selected = False
             End If
         End If
 
         ' These values feed the drag that follows. OffsetList reads a28e7b29a63127a2.
-        a28e7b29a63127a2 = objShape
-        a9a2e080cc73c118 = objLine
-        hb = objAnnotation
-        hh = objPivot
-        hc = objImage
+        mdownitem = objShape
+        mdownline = objLine
+        mobjAnnotationEdit = objAnnotation
+        mobjSelectedPivot = objPivot
+        mobjImageEdit = objImage
 
     End Sub
 
@@ -442,7 +442,7 @@ Partial Public Class Model
         Dim objAnnotation As Annotation
         Dim objImage As Image
 
-        objLocation = CanvasLocation(e.X, e.Y)
+        objLocation = jt(e.X, e.Y)
 
         objShape = ShapeFromLocation(objLocation, False)
         objLine = LineFromLocation(objLocation)
@@ -455,18 +455,18 @@ Partial Public Class Model
         ' Enter and leave events fire on a change from the values kept from the previous move, so
         ' each fires once per crossing.
         If objShape Is Nothing Then
-            If Not a425df50da91b265 Is Nothing Then
+            If Not mobjCurrentShape Is Nothing Then
                 'Raise the leave event
-                ClearAnnotationHighlight()
-                OnShapeLeave(a425df50da91b265, e)
+                kb()
+                OnShapeLeave(mobjCurrentShape, e)
             End If
 
             If objLine Is Nothing Then objAnnotation = AnnotationFromLocation(objLocation)
         Else
 
-            If Not objShape Is a425df50da91b265 Then
+            If Not objShape Is mobjCurrentShape Then
                 OnShapeEnter(objShape, e)
-                SetAnnotationHighlight(objShape)
+                ka(objShape)
             End If
 
             objAnnotation = AnnotationFromLocation(objShape, objLocation)
@@ -477,12 +477,12 @@ Partial Public Class Model
         If objLine Is Nothing Then
 
             If Not ffe3c5ab861b6d1e Is Nothing Then
-                ClearAnnotationHighlight()
+                kb()
                 OnLineLeave(ffe3c5ab861b6d1e, e)
             End If
 
             If Not a72cfe930e213208 Is Nothing Then
-                ClearAnnotationHighlight()
+                kb()
                 OnPivotLeave(a72cfe930e213208, e)
             End If
 
@@ -490,7 +490,7 @@ Partial Public Class Model
 
             If Not objLine Is ffe3c5ab861b6d1e Then
                 OnLineEnter(objLine, e)
-                SetAnnotationHighlight(objLine)
+                ka(objLine)
             End If
 
             If objPivot Is Nothing Then
@@ -499,7 +499,7 @@ Partial Public Class Model
                 End If
             ElseIf Not objPivot Is a72cfe930e213208 Then
                 OnPivotEnter(objPivot, e)
-                SetAnnotationHighlight(objPivot)
+                ka(objPivot)
             End If
 
         End If
@@ -523,7 +523,7 @@ Partial Public Class Model
         End If
 
         ' These are kept for the next move's comparison and for SetPointer, which reads he.
-        a425df50da91b265 = objShape
+        mobjCurrentShape = objShape
         ffe3c5ab861b6d1e = objLine
         he = objAnnotation
         a72cfe930e213208 = objPivot
@@ -547,7 +547,7 @@ Partial Public Class Model
                 If objShape.Selected AndAlso objShape.SelectionPath.IsVisible(objLocation) Then
                     ' The lowest RenderOrder wins across every test in this loop, whether the
                     ' match came from the selection path or from the body.
-                    If objReturn Is Nothing OrElse objShape.RenderOrder < objReturn.RenderOrder Then
+                    If objReturn Is Nothing OrElse objShape.Zorder < objReturn.Zorder Then
                         objReturn = objShape
                     End If
                 End If
@@ -561,13 +561,13 @@ Partial Public Class Model
                         ' centred on the path.
                         If objShape.GraphicsPath.IsOutlineVisible(objLocation, New Pen(Color.Black, objShape.BorderWidth + 2)) Then
                             'Check the z order and get the best match
-                            If objReturn Is Nothing OrElse objShape.RenderOrder < objReturn.RenderOrder Then
+                            If objReturn Is Nothing OrElse objShape.Zorder < objReturn.Zorder Then
                                 objReturn = objShape
                             End If
                         End If
                     ElseIf objShape.GraphicsPath.IsVisible(objLocation) Then
                         'Check the z order and get the best match. Earlier shapes will overrule later ones.
-                        If objReturn Is Nothing OrElse objShape.RenderOrder < objReturn.RenderOrder Then
+                        If objReturn Is Nothing OrElse objShape.Zorder < objReturn.Zorder Then
                             objReturn = objShape
                         End If
                     End If
@@ -646,7 +646,7 @@ Partial Public Class Model
 
             For Each objPivot In objLine.Pivots
 
-                If Not objPivot.Annotation Is Nothing AndAlso objPivot.Annotation.WorkingRectangle.Contains(objLocation.X, objLocation.Y) Then
+                If Not objPivot.Annotation Is Nothing AndAlso objPivot.Annotation._InternalRectangle.Contains(objLocation.X, objLocation.Y) Then
                     Return objPivot.Annotation
                 End If
 
@@ -672,7 +672,7 @@ Partial Public Class Model
             If objShape Is Nothing Then
                 Me.Cursor = Cursors.Default
             Else
-                henCurrent = objShape.HandleTypeFromPointer(intX, intY, New Size(6, 6))
+                henCurrent = objShape.GetHandle(intX, intY, New Size(6, 6))
 
                 ' Resize cursors appear only for a selected, scalable shape. Otherwise the body
                 ' shows SizeAll and a handle leaves the cursor as it was.
@@ -765,7 +765,7 @@ Partial Public Class Model
                 dteAnnotation = CType(enmAnnotations.Current, DictionaryEntry)
                 objAnnotation = CType(dteAnnotation.Value, Annotation)
                 ' The first annotation in enumeration order whose rectangle holds the point wins.
-                If objAnnotation.WorkingRectangle.Contains(objLocation.X, objLocation.Y) Then
+                If objAnnotation._InternalRectangle.Contains(objLocation.X, objLocation.Y) Then
                     Return objAnnotation
                 End If
             Loop
@@ -800,11 +800,11 @@ Partial Public Class Model
         ' annotation to edit.
         be0905729e73ee83.Enabled = False
 
-        If Not hd Is Nothing Then
-            hd.Selected = True
+        If Not mobjTextEdit Is Nothing Then
+            mobjTextEdit.Selected = True
             ' SetCaret must come before CreateEditCaret, which reads the caret index it sets.
-            hd.SetCaret(objLocation)
-            CreateEditCaret(hd)
+            mobjTextEdit.SetCaret(objLocation)
+            CreateEditCaret(mobjTextEdit)
         End If
 
     End Sub
@@ -813,9 +813,9 @@ Partial Public Class Model
 
         be0905729e73ee83.Enabled = False
 
-        If Not hd Is Nothing Then
-            hd.Selected = False
-            hd = Nothing
+        If Not mobjTextEdit Is Nothing Then
+            mobjTextEdit.Selected = False
+            mobjTextEdit = Nothing
         End If
 
     End Sub
@@ -870,7 +870,7 @@ Partial Public Class Model
         ' Canvas coordinates are scaled by the zoom and shifted by DisplayRectangle. Example:
         ' right 40, top 10 and height 12 at zoom 1.5, with DisplayRectangle at (-20, 0), give (40,
         ' 15, 1.5, 18).
-        sngzoom = m_sdMain.Zoom
+        sngzoom = mrenSourceRender.Zoom
 
         'Convert to screen coordinates
         be0905729e73ee83.DrawRectangle = New RectangleF(objDisplay.X * sngzoom + Me.DisplayRectangle.X, objDisplay.Y * sngzoom + Me.DisplayRectangle.Y, objDisplay.Width * sngzoom, objDisplay.Height * sngzoom)
@@ -891,7 +891,7 @@ Partial Public Class Model
 
         ' This copies the pixels of m_sdMain.Bitmap inside the caret rectangle into the caret's
         ' own bitmap.
-        objGraphics.DrawImage(m_sdMain.Bitmap, 0, 0, objRect, GraphicsUnit.Pixel)
+        objGraphics.DrawImage(mrenSourceRender.Bitmap, 0, 0, objRect, GraphicsUnit.Pixel)
         objGraphics.Dispose()
 
         be0905729e73ee83.RenderBitmap = objBitmap
@@ -969,7 +969,7 @@ L0:
         If dctShapes.Count > 0 Then
 
             'Find the largest z order
-            enmShapes = d798747ffb890162.GetEnumerator
+            enmShapes = mobjShapes.GetEnumerator
             Do While enmShapes.MoveNext
                 dteEntry = CType(enmShapes.Current, DictionaryEntry)
                 objCurrent = CType(dteEntry.Value, Shape)
@@ -980,7 +980,7 @@ L0:
 
             objShape = objBest
 
-            enmShapes = d798747ffb890162.GetEnumerator
+            enmShapes = mobjShapes.GetEnumerator
             Do While enmShapes.MoveNext
                 dteEntry = CType(enmShapes.Current, DictionaryEntry)
                 objCurrent = CType(dteEntry.Value, Shape)
@@ -997,9 +997,9 @@ L0:
 
             objShape.Selected = True
 
-            If Not RectanglePointer(objShape, f6edffe13b1f260b) Then
+            If Not RectanglePointer(objShape, mrctModelRect) Then
                 'The shape is out of the window and the view is moved to the item
-                ShapeOffsetIntoView(objShape)
+                jp(objShape)
             End If
 
         End If
@@ -1019,16 +1019,16 @@ L0:
 
 #Region " Toolbar Property Operations "
 
-    Private Function CanvasLocation(ByVal e As MouseEventArgs) As Point
+    Private Function GetVirtualPoint(ByVal e As MouseEventArgs) As Point
 
         Dim objLocation As Point
         Dim szeGrid As Size
 
-        objLocation = CanvasLocation(e.X, e.Y)
-        szeGrid = m_sdMain.GridSize
+        objLocation = jt(e.X, e.Y)
+        szeGrid = mrenSourceRender.GridSize
 
         'Modify the point if dragging with a grid is required.
-        If hn Then
+        If mAlignGrid Then
             'Modify the location
             objLocation = New Point(objLocation.X \ szeGrid.Width * szeGrid.Width, objLocation.Y \ szeGrid.Height * szeGrid.Height)
         End If
@@ -1044,10 +1044,10 @@ L0:
     Private Sub RaiseGroup(ByVal objShape As Shape, ByVal bolSelect As Boolean)
 
         'Sets other shapes in the group to the same selection setting
-        If dcb41ae37e635f36 Is Nothing Then Exit Sub
+        If mGrouping Is Nothing Then Exit Sub
 
         ' Rendering is suspended for the batch, but no RenderModel call is made here.
-        m_sdMain.SuspendRender()
+        mrenSourceRender.SuspendRender()
 
         ht = True
 
@@ -1057,7 +1057,7 @@ L0:
         Dim objGroup As Group
         Dim objOptions As Group.Options
 
-        enmGroups = dcb41ae37e635f36.GetEnumerator
+        enmGroups = mGrouping.GetEnumerator
 
         'Find other groups that this shape is in
         Do While enmGroups.MoveNext
@@ -1074,7 +1074,7 @@ L0:
             End If
         Loop
 
-        m_sdMain.ResumeRender()
+        mrenSourceRender.ResumeRender()
 
         ht = False
 
@@ -1097,19 +1097,19 @@ L0:
 
             ' Members are brought to front in enumeration order, so the last one enumerated ends
             ' on top.
-            d798747ffb890162.BringToFront(objShape)
+            mobjShapes.BringToFront(objShape)
         Loop
 
     End Sub
 
-    Private Function ConnectedLines(ByVal objShape As Shape) As Lines
+    Private Function GetLinesFromShape(ByVal objShape As Shape) As Lines
 
         Dim enmLines As IDictionaryEnumerator
         Dim dteLine As DictionaryEntry
         Dim objLine As Line
         Dim dctNew As New Lines
 
-        enmLines = b3ecd7bbe102184b.GetEnumerator
+        enmLines = mobjLines.GetEnumerator
 
         Do While enmLines.MoveNext
             dteLine = CType(enmLines.Current, DictionaryEntry)
@@ -1124,7 +1124,7 @@ L0:
 
     End Function
 
-    Private Function ConnectedShapes(ByVal objLine As Line) As Shapes
+    Private Function GetShapesFromLine(ByVal objLine As Line) As Shapes
 
         Dim objPivot As Pivot
         Dim objShapes As New Shapes
@@ -1154,16 +1154,16 @@ L0:
             Case RenderList.RenderListType.Shapes
 
                 'Get the paths only since the boundary is based on the outside of the path
-                m_sdMain.ActionPath = New GraphicsPath
+                mrenSourceRender.ActionPath = New GraphicsPath
                 For Each objShape In hl
                     If objShape.AllowMove Then
                         ' False keeps each shape a separate figure instead of joining it to the
                         ' previous one. Shapes that cannot move are left out of the outline.
-                        m_sdMain.ActionPath.AddPath(objShape.GraphicsPath, False)
+                        mrenSourceRender.ActionPath.AddPath(objShape.GraphicsPath, False)
                     End If
                 Next
 
-                m_sdMain.Fill = True
+                mrenSourceRender.Fill = True
 
         End Select
 
@@ -1180,22 +1180,22 @@ L0:
         ' may go ahead, so it must be set. hm, kept by SetPointer, chooses between moving and
         ' scaling.
         If hm = Shape.HandleType.None Then
-            If Not a28e7b29a63127a2.AllowMove Then Exit Sub
+            If Not mdownitem.AllowMove Then Exit Sub
         Else
-            If Not a28e7b29a63127a2.AllowScale Then Exit Sub
+            If Not mdownitem.AllowScale Then Exit Sub
         End If
 
-        objLocation = CanvasLocation(e.X, e.Y)
+        objLocation = jt(e.X, e.Y)
 
         ' Suspending rendering stops each Offset or Scale from rendering on its own. One
         ' RenderModel follows the loop.
-        m_sdMain.SuspendRender()
+        mrenSourceRender.SuspendRender()
 
         ht = True
 
         ' SetScale runs whenever the pressed shape is scalable, even on a plain move.
-        If a28e7b29a63127a2.AllowScale Then
-            SetScale(a28e7b29a63127a2, objLocation.X, objLocation.Y, hm, bolShift)
+        If mdownitem.AllowScale Then
+            d594a00831d10526(mdownitem, objLocation.X, objLocation.Y, hm, bolShift)
         End If
 
         For Each objShape In hl
@@ -1213,14 +1213,14 @@ L0:
 
         Next
 
-        m_sdMain.ResumeRender()
+        mrenSourceRender.ResumeRender()
         ht = False
 
         'Render the objects in the old position and redraw
-        m_sdMain.RenderModel(f6edffe13b1f260b)
+        mrenSourceRender.RenderModel(mrctModelRect)
 
         'Cache visible rectangle
-        SetWorkingRectangle(hr)
+        d608439917c47866(hr)
 
     End Sub
 

@@ -34,20 +34,20 @@ Partial Public Class Model
     ''' Used as the start point for new lines and shapes, and as the bottom right corner of the
     ''' default template.
     ''' </summary>
-    Private c565f03dd1c45a77 As Point
+    Private mdown As Point
 
     ''' <summary>
     ''' Private state variable holding the current mouse location just before the previous MouseUp call, relative to the top left corner of the model's visible area.
     ''' </summary>
     ''' <remarks></remarks>
-    Private dbd777df031535d8 As Point
+    Private mlast As Point
 
     Private ff5ad9d513b08229 As Line
 
     ''' <summary>
     ''' Private state variable holding the MouseEventArgs containing the current button state and click count and coordinates.
     ''' </summary>
-    Private hi As System.Windows.Forms.MouseEventArgs
+    Private mobjLastMouseEventArgs As System.Windows.Forms.MouseEventArgs
 
     ''' <summary>
     ''' Private state variable specifying how interactive actions are rendered.
@@ -55,7 +55,6 @@ Partial Public Class Model
     ''' <remarks></remarks>
     Private d228e0b071bd6b3a As ActionStyleEnum
 
-    Private ho As InteractiveModeEnum
 
     ''' <summary>
     ''' While True, eb8e249c23610662 leaves pivots unchanged.
@@ -88,11 +87,6 @@ Partial Public Class Model
     ''' <remarks></remarks>
     Private ic As InternalControlStyles
 
-    ''' <summary>
-    ''' Enumerated as DictionaryEntry pairs whose values are Line objects.
-    ''' </summary>
-    Private WithEvents b3ecd7bbe102184b As Lines
-    Private WithEvents d798747ffb890162 As Shapes
 
     '************************************************************
     'Methods
@@ -112,7 +106,7 @@ Partial Public Class Model
         If hl Is Nothing Then Exit Sub
 
         'Suspend rendering and update the offset
-        sd.SuspendRender()
+        mrenSourceRender.SuspendRender()
         ' ht blocks d608439917c47866 while pivots move; it is cleared before the final draw.
         ht = True
 
@@ -120,8 +114,8 @@ Partial Public Class Model
         If d228e0b071bd6b3a = ActionStyleEnum.Wireframe Then
             ' A fresh path is made on each call because the line paths added below already
             ' hold the moved positions. Reusing the old path would keep the previous outlines.
-            sd.ActionPath = New GraphicsPath
-            sd.Fill = False
+            mrenSourceRender.ActionPath = New GraphicsPath
+            mrenSourceRender.Fill = False
         End If
 
         'Loop through all lines and move their pivots
@@ -139,7 +133,7 @@ Partial Public Class Model
 
             'Add the latest path and update anchors
             If d228e0b071bd6b3a = ActionStyleEnum.Wireframe Then
-                sd.ActionPath.AddPath(linLine.GraphicsPath, False)
+                mrenSourceRender.ActionPath.AddPath(linLine.GraphicsPath, False)
             Else
                 ' Realtime mode moves the lines themselves, so anchors are updated and the
                 ' lines invalidated instead of building a path.
@@ -150,11 +144,11 @@ Partial Public Class Model
         Next linLine
 
         'Resume rendering
-        sd.ResumeRender()
+        mrenSourceRender.ResumeRender()
         ht = False
 
         'Render the model and the action path if possible
-        sd.RenderModel(f6edffe13b1f260b)
+        mrenSourceRender.RenderModel(mrctModelRect)
         d608439917c47866(hr)
 
     End Sub
@@ -171,8 +165,8 @@ Partial Public Class Model
         'Create the translate matrix and render the path
         matMatrix.Translate(lngOffsetX, lngOffsetY)
         ' Translates the existing path in place, so sd.ActionPath must already be set.
-        sd.ActionPath.Transform(matMatrix)
-        sd.RenderModel()
+        mrenSourceRender.ActionPath.Transform(matMatrix)
+        mrenSourceRender.RenderModel()
         d608439917c47866(hr)
     End Sub
     ''' <summary>
@@ -202,8 +196,8 @@ Partial Public Class Model
         lngY = shpActive.Y
 
         'Allocate a new graphics path
-        Me.sd.ActionPath = New GraphicsPath
-        Me.sd.Fill = True
+        Me.mrenSourceRender.ActionPath = New GraphicsPath
+        Me.mrenSourceRender.Fill = True
 
         'Get all shape actions
         For Each shpShape In Me.hl
@@ -250,13 +244,13 @@ Partial Public Class Model
                 matMatrix.Reset()
 
                 'Add to action path
-                Me.sd.ActionPath.AddPath(pathGraphicsPath, False)
+                Me.mrenSourceRender.ActionPath.AddPath(pathGraphicsPath, False)
 
             End If
         Next shpShape
 
         'Render the action list
-        Me.sd.RenderModel()
+        Me.mrenSourceRender.RenderModel()
         d608439917c47866(hr)
     End Sub
     ''' <summary>
@@ -276,9 +270,9 @@ Partial Public Class Model
         ' Wireframe mode shows only the line's path, while Realtime mode invalidates the line
         ' so the moved pivot is drawn directly.
         If Me.d228e0b071bd6b3a = ActionStyleEnum.Wireframe Then
-            Me.sd.ActionPath = linLine.GraphicsPath
-            Me.sd.Fill = False
-            Me.sd.RenderModel()
+            Me.mrenSourceRender.ActionPath = linLine.GraphicsPath
+            Me.mrenSourceRender.Fill = False
+            Me.mrenSourceRender.RenderModel()
             d608439917c47866(hr)
         Else
             linLine.Invalidate()
@@ -390,14 +384,14 @@ Partial Public Class Model
 
         'Exit if the suspend flag set or there is no bitmap
         If ht Then Exit Sub
-        If sd.mobjBitmap Is Nothing Then Exit Sub
+        If mrenSourceRender.mobjBitmap Is Nothing Then Exit Sub
 
         'Exit if there is nothing to draw
         If rctArea.IsEmpty Then Exit Sub
 
         'Get the source rectangle and layer offset
-        rctSource.X = CType(f6edffe13b1f260b.X + rctArea.X - sd.RenderRectangle.X, Integer)
-        rctSource.Y = CType(f6edffe13b1f260b.Y + rctArea.Y - sd.RenderRectangle.Y, Integer)
+        rctSource.X = CType(mrctModelRect.X + rctArea.X - mrenSourceRender.RenderRectangle.X, Integer)
+        rctSource.Y = CType(mrctModelRect.Y + rctArea.Y - mrenSourceRender.RenderRectangle.Y, Integer)
         rctSource.Width = CType(rctArea.Width, Integer)
         rctSource.Height = CType(rctArea.Height, Integer)
 
@@ -408,12 +402,12 @@ Partial Public Class Model
             'Draw the portion from the work bitmap
             'Fast copy if no need to be accurate
             If rctSource.X = 0 AndAlso rctSource.Y = 0 AndAlso rctSource.Width = hr.Width AndAlso rctSource.Height = hr.Height Then
-                g.DrawImageUnscaled(sd.Bitmap, New Point(0, 0))
+                g.DrawImageUnscaled(mrenSourceRender.Bitmap, New Point(0, 0))
             Else
                 ' SourceCopy replaces the screen pixels instead of blending them, so
                 ' transparent bitmap areas do not leave older drawing visible.
                 g.CompositingMode = CompositingMode.SourceCopy
-                g.DrawImage(sd.Bitmap, rctArea.X, rctArea.Y, rctSource, GraphicsUnit.Pixel)
+                g.DrawImage(mrenSourceRender.Bitmap, rctArea.X, rctArea.Y, rctSource, GraphicsUnit.Pixel)
             End If
         Catch
             'Problem drawing image
@@ -452,7 +446,7 @@ Partial Public Class Model
         End With
 
         'Get larger portion according to increment
-        If intWidth > sd.RenderRectangle.Width Or intHeight > sd.RenderRectangle.Height Then
+        If intWidth > mrenSourceRender.RenderRectangle.Width Or intHeight > mrenSourceRender.RenderRectangle.Height Then
 
             intWidth = intWidth * 2
             intHeight = intHeight * 2
@@ -467,7 +461,7 @@ Partial Public Class Model
             'Create the render list and render
             Me.CreateShapeRenderList(rctModel)
             Me.CreateLineRenderList(rctModel)
-            Me.sd.RenderModel(rctModel)
+            Me.mrenSourceRender.RenderModel(rctModel)
         End If
 
         'Update model rectangle to offscreen bitmap at current size
@@ -509,13 +503,13 @@ Partial Public Class Model
         rctModel = New Rectangle(lngX, lngY, intWidth, intHeight)
 
         'Visible portion has changed get a new layer
-        If lngX <> Me.f6edffe13b1f260b.X OrElse lngY <> Me.f6edffe13b1f260b.Y Then
+        If lngX <> Me.mrctModelRect.X OrElse lngY <> Me.mrctModelRect.Y Then
 
             'Call user scroll event
-            MyClass.OnScroll(lngX - Me.f6edffe13b1f260b.X, lngY - Me.f6edffe13b1f260b.Y)
+            MyClass.OnScroll(lngX - Me.mrctModelRect.X, lngY - Me.mrctModelRect.Y)
 
             'Stop editing to prevent overlap
-            If Me.hd IsNot Nothing Then
+            If Me.mobjTextEdit IsNot Nothing Then
                 Me.StopAnnotationEdit()
             End If
 
@@ -524,13 +518,13 @@ Partial Public Class Model
 
             'Check that current top left is in requested rectangle bounds
             'Prevents rerenders during mousewheel scrolling
-            If Not sd.RenderRectangle.Contains(rctModel) Then
+            If Not mrenSourceRender.RenderRectangle.Contains(rctModel) Then
 
                 'Support new top left coordinates and preserve width and height
-                If lngX > Me.f6edffe13b1f260b.X Then intWidth *= ic.PreRenderFactor
-                If lngY > Me.f6edffe13b1f260b.Y Then intHeight *= ic.PreRenderFactor
+                If lngX > Me.mrctModelRect.X Then intWidth *= ic.PreRenderFactor
+                If lngY > Me.mrctModelRect.Y Then intHeight *= ic.PreRenderFactor
 
-                If lngX < Me.f6edffe13b1f260b.X Then
+                If lngX < Me.mrctModelRect.X Then
                     ' Scrolling left or up moves the start back one view before widening, so
                     ' the extra area lies behind the view. With a 400 wide view moved from X
                     ' 1000 to 900 and a factor of 3, the render starts at 500 and is 1200
@@ -543,7 +537,7 @@ Partial Public Class Model
                         lngX = 0
                     End If
                 End If
-                If lngY < Me.f6edffe13b1f260b.Y Then
+                If lngY < Me.mrctModelRect.Y Then
                     lngY -= intHeight
                     intHeight *= ic.PreRenderFactor
                     If lngY < 0 Then
@@ -554,15 +548,15 @@ Partial Public Class Model
 
                 ' The model limits are in rendered pixels, so hy is multiplied by sd.cp before
                 ' clipping.
-                lngModelWidth = CType(Me.hy.Width * sd.cp, Integer)
-                lngModelHeight = CType(Me.hy.Height * sd.cp, Integer)
+                lngModelWidth = CType(Me.hy.Width * mrenSourceRender.cp, Integer)
+                lngModelHeight = CType(Me.hy.Height * mrenSourceRender.cp, Integer)
 
                 If lngX + intWidth > lngModelWidth Then intWidth -= (lngX + intWidth - lngModelWidth)
                 If lngY + intHeight > lngModelHeight Then intHeight -= (lngY + intHeight - lngModelHeight)
 
                 'Current zoom is less than the visible area
-                If intWidth * sd.cp < Me.Width Then intWidth = CType(Me.Width * sd.co, Integer)
-                If intHeight * sd.cp < Me.Height Then intHeight = CType(Me.Height * sd.co, Integer)
+                If intWidth * mrenSourceRender.cp < Me.Width Then intWidth = CType(Me.Width * mrenSourceRender.co, Integer)
+                If intHeight * mrenSourceRender.cp < Me.Height Then intHeight = CType(Me.Height * mrenSourceRender.co, Integer)
 
                 'Get a portion of the model at the current zoom
                 rctRender = New Rectangle(lngX, lngY, intWidth, intHeight)
@@ -570,7 +564,7 @@ Partial Public Class Model
                 'Create the new list and layer
                 Me.CreateShapeRenderList(rctRender)
                 Me.CreateLineRenderList(rctRender)
-                Me.sd.RenderModel(rctRender)
+                Me.mrenSourceRender.RenderModel(rctRender)
 
             End If
 
@@ -578,7 +572,7 @@ Partial Public Class Model
 
         ' Updated whether or not anything was rendered, so the next call compares against this
         ' scroll position.
-        Me.f6edffe13b1f260b = rctModel
+        Me.mrctModelRect = rctModel
 
         'Update model rectangle to offscreen bitmap at current size
         Me.hr = New Rectangle(0, 0, intWidth, intHeight)
@@ -590,7 +584,7 @@ Partial Public Class Model
     ''' current rendered pixels.
     ''' </summary>
     ''' <remarks></remarks>
-    Private Sub e2737e49f2dbfafd()
+    Private Sub UpdateTranslatedSize()
         Dim intWidth, intHeight As Integer
 
         'Update the render size according to the scroll bars types
@@ -604,8 +598,8 @@ Partial Public Class Model
         Me.hy = New Size(intWidth, intHeight)
 
         'Calculate current rendered screen size
-        intWidth = CType(intWidth * CType(sd.cp, Single), Integer)
-        intHeight = CType(intHeight * CType(sd.cp, Single), Integer)
+        intWidth = CType(intWidth * CType(mrenSourceRender.cp, Single), Integer)
+        intHeight = CType(intHeight * CType(mrenSourceRender.cp, Single), Integer)
 
         'Update the scrollable area if possible
         If MyBase.AutoScroll Then
@@ -661,7 +655,7 @@ Partial Public Class Model
 
         'Update pivot objects to disassociate with shape object
         If Not hu Then
-            For Each dictEntry In b3ecd7bbe102184b
+            For Each dictEntry In mobjLines
                 objLine = CType(dictEntry.Value, Line)
                 For Each pvtPivot In objLine.Pivots
                     ' Only the reference is cleared; the pivot and its line stay.
@@ -688,21 +682,21 @@ Partial Public Class Model
         'Get the current scroll position as positive offsets
         ptScroll = New Point(MyBase.AutoScrollPosition.X * -1, MyBase.AutoScrollPosition.Y * -1)
 
-        With Me.hi
+        With Me.mobjLastMouseEventArgs
             'Turn mouse movements into a multiple of
             'the grid factor once it has gone over the edge
             If .X > Me.Width Then
-                lngTemp0Width = Me.sd.GridSize.Width * 5
+                lngTemp0Width = Me.mrenSourceRender.GridSize.Width * 5
             End If
             If .X < 0 And ptScroll.X > 0 Then
-                lngTemp0Width = (0 - Me.sd.GridSize.Width) * 5
+                lngTemp0Width = (0 - Me.mrenSourceRender.GridSize.Width) * 5
             End If
 
             If .Y > Me.Height Then
-                lngTemp0Height = Me.sd.GridSize.Height * 5
+                lngTemp0Height = Me.mrenSourceRender.GridSize.Height * 5
             End If
             If .Y < 0 And ptScroll.Y > 0 Then
-                lngTemp0Height = (0 - Me.sd.GridSize.Height) * 5
+                lngTemp0Height = (0 - Me.mrenSourceRender.GridSize.Height) * 5
             End If
         End With
 
@@ -715,11 +709,11 @@ Partial Public Class Model
 
             ' The pixel step is multiplied by sd.co to get the offset applied to shapes and
             ' the action path.
-            lngTemp1Width = CType(lngTemp0Width * sd.co, Integer)
-            lngTemp1Height = CType(lngTemp0Height * sd.co, Integer)
+            lngTemp1Width = CType(lngTemp0Width * mrenSourceRender.co, Integer)
+            lngTemp1Height = CType(lngTemp0Height * mrenSourceRender.co, Integer)
 
             'Suspend rendering until complete
-            sd.SuspendRender()
+            mrenSourceRender.SuspendRender()
             ht = True
 
             'Scroll the contents and set the rectangle
@@ -727,7 +721,7 @@ Partial Public Class Model
 
                 ' Only shapes in hl with AllowMove are moved, and only while a28e7b29a63127a2
                 ' is set.
-                If a28e7b29a63127a2 IsNot Nothing Then
+                If mdownitem IsNot Nothing Then
                     'Realtime move all objects
                     For Each shpShape In hl
                         If shpShape.AllowMove Then shpShape.Offset(lngTemp1Width, lngTemp1Height)
@@ -739,13 +733,13 @@ Partial Public Class Model
                 'Create the translate matrix
                 matMatrix = New Matrix
                 matMatrix.Translate(lngTemp1Width, lngTemp1Height)
-                sd.ActionPath.Transform(matMatrix)
+                mrenSourceRender.ActionPath.Transform(matMatrix)
 
             End If
 
 
             'Resume rendering
-            sd.ResumeRender()
+            mrenSourceRender.ResumeRender()
             ht = False
 
             'Get the affected rectangle (model only)
@@ -774,17 +768,17 @@ Partial Public Class Model
             If rctPage.Y < 0 Then rctPage.Y = 0
 
             'Ensure that the locked array is unlocked
-            If sd.Locked And Not (lngTemp0Width = 0 AndAlso lngTemp0Height = 0) Then sd.Unlock()
+            If mrenSourceRender.Locked And Not (lngTemp0Width = 0 AndAlso lngTemp0Height = 0) Then mrenSourceRender.Unlock()
 
 
             'Re render the model and the action path if possible
             Me.CreateShapeRenderList(rctPage)
             Me.CreateLineRenderList(rctPage)
-            sd.RenderModel(rctPage)
+            mrenSourceRender.RenderModel(rctPage)
             d608439917c47866(hr)
 
             'Update screen offset
-            Me.dbd777df031535d8.Offset(lngTemp1Width, lngTemp1Height)
+            Me.mlast.Offset(lngTemp1Width, lngTemp1Height)
 
             'Update the scroll position
             ptScroll.X += lngTemp0Width
@@ -831,10 +825,10 @@ Partial Public Class Model
         End If
 
         'Render the lists
-        Me.CreateShapeRenderList(Me.f6edffe13b1f260b)
-        Me.CreateLineRenderList(Me.f6edffe13b1f260b)
+        Me.CreateShapeRenderList(Me.mrctModelRect)
+        Me.CreateLineRenderList(Me.mrctModelRect)
 
-        sd.RenderModel(Me.f6edffe13b1f260b)
+        mrenSourceRender.RenderModel(Me.mrctModelRect)
 
     End Sub
     ''' <summary>
@@ -851,19 +845,19 @@ Partial Public Class Model
         If e.Button = MouseButtons.Left Then
             ' A new line or shape is started only while no line is being tracked; otherwise
             ' the click may add a pivot.
-            If Me.a9a2e080cc73c118 Is Nothing Then
+            If Me.mdownline Is Nothing Then
                 'Add New Line or Shape
-                If Me.a28e7b29a63127a2 IsNot Nothing Then
+                If Me.mdownitem IsNot Nothing Then
                     'Add New Line
-                    If Me.ho = InteractiveModeEnum.AddLines Or Me.ho = InteractiveModeEnum.AddShapesLines Then
+                    If Me.mInteractiveMode = InteractiveModeEnum.AddLines Or Me.mInteractiveMode = InteractiveModeEnum.AddShapesLines Then
 
                         'Get a new key
-                        objKey = b3ecd7bbe102184b.CreateKey
+                        objKey = mobjLines.CreateKey
 
                         'Add the line to the collection
                         Dim linLine As Line
 
-                        linLine = b3ecd7bbe102184b.Add(objKey, Me.a28e7b29a63127a2, Me.c565f03dd1c45a77)
+                        linLine = mobjLines.Add(objKey, Me.mdownitem, Me.mdown)
 
                         'Make the line invisible if drawing without offscreen bitmap so it will still receive mouse events
                         If Me.d228e0b071bd6b3a = ActionStyleEnum.Wireframe Then
@@ -888,22 +882,22 @@ Partial Public Class Model
                         OnPivotMouseDown(pvtPivot, e)
 
                         'Store for pivot tracking, clear the current dock shapes object
-                        Me.a9a2e080cc73c118 = linLine
-                        Me.hh = pvtPivot
-                        Me.a28e7b29a63127a2 = Nothing
+                        Me.mdownline = linLine
+                        Me.mobjSelectedPivot = pvtPivot
+                        Me.mdownitem = Nothing
 
                     End If
 
                     'If the interactive mode is to add shape then there must be a shape template available
-                ElseIf Not Me.hz Is Nothing And (Me.ho = InteractiveModeEnum.AddShapes Or Me.ho = InteractiveModeEnum.AddShapesLines) Then
+                ElseIf Not Me.hz Is Nothing And (Me.mInteractiveMode = InteractiveModeEnum.AddShapes Or Me.mInteractiveMode = InteractiveModeEnum.AddShapesLines) Then
                     'Suspend rendering while the new shape is set up
                     Me.ht = True
 
                     'Get a new key
-                    objKey = d798747ffb890162.CreateKey
+                    objKey = mobjShapes.CreateKey
 
                     'Add the shape to the collection set at the current mouse coordinate
-                    shpShape = d798747ffb890162.Add(objKey, Me.c565f03dd1c45a77, Me.hz)
+                    shpShape = mobjShapes.Add(objKey, Me.mdown, Me.hz)
 
                     'Make the shape invisible if drawing without offscreen bitmap so it will still receive mouse events
                     If Me.d228e0b071bd6b3a = ActionStyleEnum.Wireframe Then
@@ -917,7 +911,7 @@ Partial Public Class Model
                     shpShape.Update()
 
                     'Size according to minimum, starting from the bottom right coordinate
-                    shpShape.Location = New Point(Me.c565f03dd1c45a77.X - shpShape.MinimumSize.Width, Me.c565f03dd1c45a77.Y - shpShape.MinimumSize.Height)
+                    shpShape.Location = New Point(Me.mdown.X - shpShape.MinimumSize.Width, Me.mdown.Y - shpShape.MinimumSize.Height)
                     shpShape.Size = shpShape.MinimumSize
 
                     'Fake the selection state and resize so the interface is correct
@@ -925,7 +919,7 @@ Partial Public Class Model
                     Me.hm = Shape.HandleType.BottomRight
 
                     'Store the current new shape for effieciency
-                    Me.a28e7b29a63127a2 = shpShape
+                    Me.mdownitem = shpShape
 
                     'Resume normal operations
                     Me.ht = False
@@ -935,7 +929,7 @@ Partial Public Class Model
                         Me.c90fed8eeb0769ef.AddShape(shpShape)
 
                         'Render the lists (actionlist is refreshed in OnModelMouseMove)
-                        sd.RenderModel(Me.f6edffe13b1f260b)
+                        mrenSourceRender.RenderModel(Me.mrctModelRect)
                         d608439917c47866(hr)
 
                     End If
@@ -945,9 +939,9 @@ Partial Public Class Model
             Else
 
                 'ExpandByPivot Mode Add a Continuation Line
-                If Me.hh Is Nothing AndAlso Me.ff5ad9d513b08229 Is Me.a9a2e080cc73c118 AndAlso Me.a9a2e080cc73c118.AllowExpand Then
-                    Me.a9a2e080cc73c118.AddPivot(Me.jt(e.X, e.Y))
-                    Me.a9a2e080cc73c118.Invalidate()
+                If Me.mobjSelectedPivot Is Nothing AndAlso Me.ff5ad9d513b08229 Is Me.mdownline AndAlso Me.mdownline.AllowExpand Then
+                    Me.mdownline.AddPivot(Me.jt(e.X, e.Y))
+                    Me.mdownline.Invalidate()
                 End If
 
             End If
@@ -956,7 +950,7 @@ Partial Public Class Model
 
         If e.Button = MouseButtons.Right Then
             ' A right click makes the current shape the template for later shapes.
-            If Me.a28e7b29a63127a2 IsNot Nothing Then Me.hz = Me.a28e7b29a63127a2
+            If Me.mdownitem IsNot Nothing Then Me.hz = Me.mdownitem
         End If
 
     End Sub
@@ -973,7 +967,7 @@ Partial Public Class Model
         Dim shpShape As Shape
 
         'Get zoom
-        fltZoom = sd.co
+        fltZoom = mrenSourceRender.co
 
         'Update the current selection rectangle depending on x and y movement
         rctTemp0.Location = Me.jt(rctSelection.X, rctSelection.Y)
@@ -991,7 +985,7 @@ Partial Public Class Model
 
         'Process the selected shapes
         For Each shpShape In c90fed8eeb0769ef
-            If shpShape.Selected Then Me.a7a15ccc90aa0a45(shpShape, True)
+            If shpShape.Selected Then Me.RaiseGroup(shpShape, True)
         Next shpShape
 
         'Resume rendering
@@ -1011,7 +1005,7 @@ Partial Public Class Model
         Dim linLine As Line
 
         'Get zoom
-        fltZoom = sd.co
+        fltZoom = mrenSourceRender.co
 
         'Update the current selection rectangle depending on x and y movement
         rctTemp0.Location = Me.jt(rctSelection.X, rctSelection.Y)
@@ -1021,7 +1015,7 @@ Partial Public Class Model
         SuspendModel()
 
         'Get all lines inside selected area
-        For Each dcEntry In Me.b3ecd7bbe102184b
+        For Each dcEntry In Me.mobjLines
             linLine = CType(dcEntry.Value, Line)
             linLine.Selected = rctTemp0.IntersectsWith(linLine.Rectangle)
         Next
@@ -1044,7 +1038,7 @@ Partial Public Class Model
         Dim fltZoom As Single
 
         'Get zoom
-        fltZoom = sd.co
+        fltZoom = mrenSourceRender.co
 
         ' DisplayRectangle.X is zero or negative, so subtracting it adds the scroll offset
         ' before scaling. With sd.co 2, pixel 10 and DisplayRectangle.X -100, world X is (10 +
@@ -1061,12 +1055,12 @@ Partial Public Class Model
     ''' <param name="rctTile">A Rectangle to update to world coordinates.</param>
     ''' <returns>A converted rectangle.</returns>
     ''' <remarks></remarks>
-    Private Function ju(ByVal rctTile As Rectangle) As Rectangle
+    Private Function WorkingRectangle(ByVal rctTile As Rectangle) As Rectangle
         Dim fltZoom As Single
         Dim ptWorld As RectangleF
 
         'Get zoom
-        fltZoom = sd.co
+        fltZoom = mrenSourceRender.co
 
         ' Each component is multiplied by sd.co and rounded separately, so the width can
         ' differ by one from the rounded right edge minus the rounded left edge.
@@ -1086,7 +1080,7 @@ Partial Public Class Model
         Dim ptWorld As RectangleF
 
         'Get zoom
-        fltZoom = sd.cp
+        fltZoom = mrenSourceRender.cp
 
         ' Same as ju but multiplied by sd.cp.
         ptWorld = New RectangleF(rctTile.X * fltZoom, rctTile.Y * fltZoom, rctTile.Width * fltZoom, rctTile.Height * fltZoom)
@@ -1104,7 +1098,7 @@ Partial Public Class Model
 
         ' The 32 by 32 rectangle ends at c565f03dd1c45a77, which makes that point its bottom
         ' right corner.
-        Me.hz.GraphicsPath.AddRectangle(New Rectangle(Me.c565f03dd1c45a77.X - 32, Me.c565f03dd1c45a77.Y - 32, 32, 32))
+        Me.hz.GraphicsPath.AddRectangle(New Rectangle(Me.mdown.X - 32, Me.mdown.Y - 32, 32, 32))
     End Sub
     ''' <summary>
     ''' Sets the correct client area scroll bar location when changing scroll region.
@@ -1147,7 +1141,7 @@ Partial Public Class Model
         Dim objKeys As New ArrayList
 
         'Collect the lines attached to the shape at either end
-        For Each dictEntry In Me.b3ecd7bbe102184b
+        For Each dictEntry In Me.mobjLines
 
             linLine = CType(dictEntry.Value, Line)
             ' Only the first and last pivots are checked, so a line touching the shape only at
@@ -1167,16 +1161,16 @@ Partial Public Class Model
 
         'Remove all line keys
         'Keys are stored first so that the collection is not changed while it is enumerated
-        SyncLock b3ecd7bbe102184b.SyncRoot
+        SyncLock mobjLines.SyncRoot
             For Each objKey In objKeys
-                Me.b3ecd7bbe102184b.Remove(objKey)
+                Me.mobjLines.Remove(objKey)
             Next
         End SyncLock
 
         objKeys.Clear()
 
         'Remove the shape from the collection
-        Me.d798747ffb890162.Remove(shpShape.Key)
+        Me.mobjShapes.Remove(shpShape.Key)
 
         'Resume rendering
         ResumeModel()
@@ -1188,7 +1182,7 @@ Partial Public Class Model
     ''' <param name="strAction">The action requested.</param>
     ''' <param name="ptPaste">The coordinates of the paste event.</param>
     ''' <remarks></remarks>
-    Private Sub c5c7a6f8df667606(ByVal strAction As String, ByVal ptPaste As Point)
+    Private Sub ExecuteCommand(ByVal strAction As String, ByVal ptPaste As Point)
         Dim strTemp1 As String
 
         'Get the action in lower case

@@ -70,11 +70,13 @@ Partial Public Class Model
         AddShapes
         AddLines
         AddShapesLines
+        Interactive
     End Enum
 
     Public Enum ActionStyleEnum
         Wireframe
         Realtime
+        Pan
     End Enum
 
     Public Enum DeleteModeEnum
@@ -138,7 +140,7 @@ Partial Public Class Model
         'Copy selected lines to the drag lines buffer
         Dim allLines As Boolean
 
-        For Each entry As DictionaryEntry In b3ecd7bbe102184b
+        For Each entry As DictionaryEntry In mobjLines
             Dim modelLine As Line = CType(entry.Value, Line)
 
             'Detach pivots docked to selected shapes - if required
@@ -170,9 +172,9 @@ Partial Public Class Model
         If removeSelected Then
             ' Removal is collected first and done after the loop, because a Hashtable-style
             ' collection cannot be changed while it is enumerated.
-            SyncLock b3ecd7bbe102184b.SyncRoot
+            SyncLock mobjLines.SyncRoot
                 For Each lineKey As Object In removeBuffer
-                    b3ecd7bbe102184b.Remove(lineKey)
+                    mobjLines.Remove(lineKey)
                 Next
             End SyncLock
 
@@ -180,7 +182,7 @@ Partial Public Class Model
         End If
 
         'Copy selected shapes to the drag shapes buffer
-        For Each entry As DictionaryEntry In d798747ffb890162
+        For Each entry As DictionaryEntry In mobjShapes
 
             Dim modelShape As Shape = CType(entry.Value, Shape)
 
@@ -198,7 +200,7 @@ Partial Public Class Model
 
         'Delete selected shapes
         If removeSelected Then
-            SyncLock d798747ffb890162.SyncRoot
+            SyncLock mobjShapes.SyncRoot
                 ' Shapes are removed through b89b124d086cea02 with the Shape itself, not by key.
                 For Each selectedShape As Shape In removeBuffer
                     b89b124d086cea02(selectedShape)
@@ -230,7 +232,7 @@ Partial Public Class Model
 
                 ' A new Line is built from the serialized form instead of reusing the buffered
                 ' instance. This lets the same buffer be pasted more than once.
-                Dim newLine As New Line(bufferedLine.Serialize(bufferedLine.Key), d798747ffb890162)
+                Dim newLine As New Line(bufferedLine.Serialize(bufferedLine.Key), mobjShapes)
 
                 Dim linePivot As Pivot
                 For Each linePivot In newLine.Pivots
@@ -246,8 +248,8 @@ Partial Public Class Model
                 Next
 
                 'Add the line (without a call to AddLine() to avoid calling Pivots.Add() and Lines.AddRange for each line) 
-                If ib.IsCopy Then newLine.kv = b3ecd7bbe102184b.CreateKey()
-                b3ecd7bbe102184b.Add(newLine.Key, newLine)
+                If ib.IsCopy Then newLine.m_key = mobjLines.CreateKey()
+                mobjLines.Add(newLine.Key, newLine)
 
             Next
 
@@ -257,7 +259,7 @@ Partial Public Class Model
         If Not ib.ShapesBuffer Is Nothing Then
 
             'Dont add the shape to the IModel suspend events
-            iv(False, Nothing)
+            ClearShapeSelection(False, Nothing)
 
             For Each bufferedShape As Shape In ib.ShapesBuffer
 
@@ -280,11 +282,11 @@ Partial Public Class Model
 
                 ' Same key rule as for lines: a copy takes a new key, a cut keeps its original
                 ' one.
-                If ib.IsCopy Then newShape.ao = d798747ffb890162.CreateKey()
-                d798747ffb890162.Add(newShape.Key, newShape)
+                If ib.IsCopy Then newShape.vntKey = mobjShapes.CreateKey()
+                mobjShapes.Add(newShape.Key, newShape)
                 ' Each shape is brought to the front in buffer order, so later buffered shapes sit
                 ' on top.
-                d798747ffb890162.BringToFront(newShape)
+                mobjShapes.BringToFront(newShape)
 
             Next
 
@@ -304,7 +306,7 @@ Partial Public Class Model
         Dim extent As New System.Drawing.Size(0, 0)
 
         'Find the lower bottom right hand corner of all shapes and lines
-        For Each entry As DictionaryEntry In d798747ffb890162
+        For Each entry As DictionaryEntry In mobjShapes
 
             Dim modelShape As Shape = CType(entry.Value, Shape)
 
@@ -313,7 +315,7 @@ Partial Public Class Model
 
         Next
 
-        For Each entry As DictionaryEntry In b3ecd7bbe102184b
+        For Each entry As DictionaryEntry In mobjLines
 
             Dim modelLine As Line = CType(entry.Value, Line)
 
@@ -336,11 +338,161 @@ Partial Public Class Model
 
     End Sub
 
+    ''' <summary>
+    ''' Called after a cut or copy has filled the clipboard buffers: the buffered shapes and lines
+    ''' are replaced by copies made from their xml, so later changes to the originals do not
+    ''' change what is pasted.
+    ''' </summary>
     Private Sub b6539b3735e99edd()
+
+        Dim snapShapes As New Shapes
+        Dim bufferShapes As New ArrayList
+        Dim bufferLines As New ArrayList
+
+        For Each bufferedShape As Shape In ib.ShapesBuffer
+            Dim copyShape As New Shape(bufferedShape.Serialize(bufferedShape.Key))
+            bufferShapes.Add(copyShape)
+            snapShapes.Add(copyShape.Key, copyShape)
+        Next
+
+        ' Lines are rebuilt against the copied shapes, so no copy is tied to a shape of the model.
+        For Each bufferedLine As Line In ib.LinesBuffer
+            bufferLines.Add(New Line(bufferedLine.Serialize(bufferedLine.Key), snapShapes))
+        Next
+
+        ib.ShapesBuffer = bufferShapes
+        ib.LinesBuffer = bufferLines
 
     End Sub
 
+    ''' <summary>
+    ''' Called before a paste: a paste with nothing cut or copied finds empty buffers.
+    ''' </summary>
     Private Sub bbc5814d5c2cdaa1()
+
+        If ib.ShapesBuffer Is Nothing Then ib.ShapesBuffer = New ArrayList
+        If ib.LinesBuffer Is Nothing Then ib.LinesBuffer = New ArrayList
+
+    End Sub
+
+    ''' <summary>
+    ''' Sets up what the field declarations do not: the text caret, the template shape used to
+    ''' add shapes interactively, the default action style and tooltips, the scroll bar sizes and
+    ''' the model size, which starts at the control size.
+    ''' </summary>
+    Private Sub InitializeModel()
+
+        be0905729e73ee83 = New Editing.Caret
+
+        jw()
+
+        d228e0b071bd6b3a = ActionStyleEnum.Realtime
+        hx = True
+
+        gz = SystemInformation.VerticalScrollBarWidth
+        ha = SystemInformation.HorizontalScrollBarHeight
+
+        hy = New Size(Me.Width, Me.Height)
+
+    End Sub
+
+    ''' <summary>
+    ''' A press that comes while a drag is still open (its MouseUp never arrived) first closes that
+    ''' drag: the renderer is unlocked, the action path dropped and the undo list resumed. The
+    ''' items under the pointer are then found for the new press.
+    ''' </summary>
+    Private Sub BeginNestedAction(ByVal e As MouseEventArgs)
+
+        If Not mdown.IsEmpty Then
+            If mrenSourceRender.Locked Then mrenSourceRender.Unlock()
+            mrenSourceRender.ActionPath = Nothing
+            If Not mobjAction.mblnInternalSuspend Then mobjAction.ResumeUndo()
+            mobjAction.mblnInternalSuspend = False
+        End If
+
+        ModelMouseDown(e)
+
+    End Sub
+
+    ''' <summary>
+    ''' Alt and a press selects every group the shape under the pointer activates.
+    ''' </summary>
+    Private Sub SelectModeMulti(ByVal e As MouseEventArgs)
+
+        Dim objShape As Shape = ShapeFromLocation(jt(e.X, e.Y), False)
+
+        If Not objShape Is Nothing Then RaiseGroup(objShape, True)
+
+    End Sub
+
+    ''' <summary>
+    ''' The additive form of js and bcac159b11826792: shapes and lines inside the selection
+    ''' rectangle (client coordinates) are selected, and the selection outside it is kept.
+    ''' </summary>
+    Private Sub SelectMulti(ByVal rctSelection As Rectangle)
+
+        Dim rctModel As Rectangle
+        Dim shpShape As Shape
+
+        rctModel.Location = jt(rctSelection.X, rctSelection.Y)
+        rctModel.Size = New Size(CType(rctSelection.Width * mrenSourceRender.co, Integer), CType(rctSelection.Height * mrenSourceRender.co, Integer))
+
+        SuspendModel()
+
+        For Each shpShape In c90fed8eeb0769ef
+            If rctModel.IntersectsWith(shpShape.Rectangle) Then shpShape.Selected = True
+        Next shpShape
+
+        For Each dcEntry As DictionaryEntry In mobjLines
+            If rctModel.IntersectsWith(CType(dcEntry.Value, Line).Rectangle) Then CType(dcEntry.Value, Line).Selected = True
+        Next
+
+        ResumeModel()
+
+    End Sub
+
+    ''' <summary>
+    ''' Ends the drag-scroll tracking started in OnMouseDown: the timer no longer reaches
+    ''' mobjTimer_Elapsed.
+    ''' </summary>
+    Private Sub MouseTrackEnd()
+
+        RemoveHandler msyncTimer.Elapsed, AddressOf mobjTimer_Elapsed
+
+    End Sub
+
+    ''' <summary>
+    ''' Drops the pressed line and pivot when the line is no longer in the model (for example
+    ''' after an undo), so no removed pivot is drawn or dragged.
+    ''' </summary>
+    Private Sub CheckDrawPivots()
+
+        If Not mdownline Is Nothing AndAlso Not mobjLines.ContainsValue(mdownline) Then
+            mdownline = Nothing
+            mobjSelectedPivot = Nothing
+        End If
+
+    End Sub
+
+    ''' <summary>
+    ''' Stops text editing when the edited annotation can no longer be edited.
+    ''' </summary>
+    Private Sub CheckDrawAnnotations()
+
+        If Not mobjTextEdit Is Nothing AndAlso Not mobjTextEdit.AllowEdit Then StopAnnotationEdit()
+
+    End Sub
+
+    ''' <summary>
+    ''' Shows an edit of the annotation's text: the model is rendered again, which measures the
+    ''' characters, and the caret is placed from the new measures.
+    ''' </summary>
+    Private Sub UpdateTextEdit(ByVal objAnnotation As Annotation)
+
+        mrenSourceRender.RenderModel(mrctModelRect)
+        d608439917c47866(hr)
+
+        CreateEditCaret(objAnnotation)
 
     End Sub
 

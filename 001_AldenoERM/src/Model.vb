@@ -21,7 +21,7 @@ Imports Aldeno.ERM.Editing
 #End Region
 
 <System.ComponentModel.LicenseProviderAttribute(GetType(LicenseProvider)), _
- System.ComponentModel.DesignerAttribute(GetType(System.Windows.Forms.Design.ParentControlDesigner)), _
+ System.ComponentModel.DesignerAttribute(GetType(ParentControlDesigner)), _
  ToolboxBitmap(GetType(Model), "model.gif")> _
 Partial Public Class Model
     Inherits UserControl
@@ -34,15 +34,13 @@ Partial Public Class Model
     ''' Setting one to Nothing detaches them. Because these two are Friend, other code in the
     ''' assembly can swap the collections and move the handlers with them.
     ''' </summary>
-    Friend WithEvents mcolShapes As Shapes
-    Friend WithEvents mcolLines As Lines
+    Friend WithEvents mobjShapes As New Shapes
+    Friend WithEvents mobjLines As New Lines
     ''' <summary>
     ''' Private WithEvents: only this class can replace the undo list, renderer or tooltip, and
     ''' each replacement re-attaches this class's handlers to the new instance.
     ''' </summary>
-    Private WithEvents mcolUndoList As Aldeno.ERM.Editing.UndoList
-    Private WithEvents mobjRender As Aldeno.ERM.Render
-    Private WithEvents mobjTooltip As ToolTip
+    Private WithEvents sb As ToolTip
 
     ''' <summary>
     ''' Win32 message identifiers for WM_KEYDOWN (0x0100) and WM_KEYUP (0x0101), compared
@@ -51,50 +49,16 @@ Partial Public Class Model
     Private Const WM_KEYDOWN As Integer = 256
     Private Const WM_KEYUP As Integer = 257
 
-    Private mintOffsetX As Integer
-    Private mintOffsetY As Integer
-    Private mobjGrouping As Grouping
-    Private mobjMouseShape As Shape
-    Private mobjMouseLine As Line
-    Private mobjMouseAnnotation As Annotation
-    Private mobjMouseImage As Image
-    Private mobjTextAnnotation As Annotation
-    Private mobjEnterShape As Shape
-    Private mobjEnterLine As Line
-    Private mobjEnterAnnotation As Annotation
-    Private mobjEnterPivot As Pivot
-    Private mobjEnterImage As Image
-    Private mobjHandleShape As Shape
-    Private mobjStartPoint As System.Drawing.Point
-    Private mobjLastPoint As System.Drawing.Point
-    Private mobjOffsetPoint As System.Drawing.Point
-    Private mobjMousePivot As Pivot
-    Private mobjHandleLine As Line
-    Private mobjMouseArgs As System.Windows.Forms.MouseEventArgs
-    Private mobjTimerPoint As System.Drawing.Point
-    Private mobjRenderList As RenderList
-    Private mobjActionList As RenderList
-    Private mobjSelectedList As RenderList
-    Private mobjHandleType As Shape.HandleType
-    Private mobjCaret As Aldeno.ERM.Editing.Caret
+    Private mobjNewMouse As System.Drawing.Point
+    Private ptDragMouse As System.Drawing.Point
+    Private mscroll As System.Drawing.Point
     Private mblnDragging As Boolean
-    Private menumActionStyle As ActionStyleEnum
-    Private menumInteractiveMode As InteractiveModeEnum
-    Private menumDeleteMode As DeleteModeEnum
     Private mobjLicense As License
-    Private mobjSelectionRectangle As System.Drawing.Rectangle
-    Private mobjInvalidRectangle As System.Drawing.Rectangle
-    Private mobjScaleAction As ScaleAction
     Private mblnMouseDown As Boolean
-    Private mblnSuspend As Boolean
     Private mblnScrolling As Boolean
     Private mblnZooming As Boolean
     Private mblnDesigning As Boolean
     Private mobjDragSize As System.Drawing.Size
-    Private mobjLastShape As Shape
-    Private menumSyncMode As SyncModeEnum
-    Private mobjClipboardData As ClipboardData
-    Private menumControlStyles As InternalControlStyles
     ''' <summary>
     ''' Component container for the control; disposing the control should dispose what it holds.
     ''' </summary>

@@ -12,7 +12,7 @@ Friend Class PivotXComparer
     Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements IComparer.Compare
 
         Try
-            Return (CType(x, Pivot).dr.Location.X - CType(y, Pivot).dr.Location.X)
+            Return (CType(x, Pivot).mobjPivot.Location.X - CType(y, Pivot).mobjPivot.Location.X)
         Catch
         End Try
 
@@ -25,7 +25,7 @@ Friend Class PivotYComparer
     Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements IComparer.Compare
 
         Try
-            Return (CType(x, Pivot).dr.Location.Y - CType(y, Pivot).dr.Location.Y)
+            Return (CType(x, Pivot).mobjPivot.Location.Y - CType(y, Pivot).mobjPivot.Location.Y)
         Catch
         End Try
 

@@ -49,6 +49,11 @@ Public Class Pivot
 
     Friend mblnShapeRemove As Boolean
     Friend mblnAutoDocks As Boolean
+    ''' <summary>
+    ''' Set by the owning line on its first and last pivots only: an end pivot may dock to a side
+    ''' of a shape, any other pivot only changes its anchor.
+    ''' </summary>
+    Friend ChangeAnchor As Boolean
 
     Private mobjShape As Shape
     Private mintDock As DockEnum
@@ -125,15 +130,15 @@ Public Class Pivot
             If Value Is mobjShape = False Then
                 If mblnSharing = True Then
                     If Not mobjShape Is Nothing Then
-                        mobjShape.PivotCollection.RemovePivot(Me)
-                        mobjShape.PivotCollection.AssignDockPercentages()
+                        mobjShape.objDockPercentages.RemovePivot(Me)
+                        mobjShape.objDockPercentages.AssignDockPercentages()
                         mobjShape.OnDockShare()
                     End If
 
                     If mblnSharing = True Then
                         If Not Value Is Nothing Then
-                            Value.PivotCollection.AddPivot(Me)
-                            Value.PivotCollection.AssignDockPercentages()
+                            Value.objDockPercentages.AddPivot(Me)
+                            Value.objDockPercentages.AssignDockPercentages()
                             Value.OnDockShare()
                         End If
                     End If
@@ -163,15 +168,15 @@ Public Class Pivot
                 ' The pivot is removed while the old dock mode is set and re-added after the new
                 ' one is stored.
                 If mblnSharing = True Then
-                    If Not mobjShape Is Nothing Then mobjShape.PivotCollection.RemovePivot(Me)
+                    If Not mobjShape Is Nothing Then mobjShape.objDockPercentages.RemovePivot(Me)
                 End If
 
                 mintDock = Value
 
                 If mblnSharing = True Then
                     If Not mobjShape Is Nothing Then
-                        mobjShape.PivotCollection.AddPivot(Me)
-                        mobjShape.PivotCollection.AssignDockPercentages()
+                        mobjShape.objDockPercentages.AddPivot(Me)
+                        mobjShape.objDockPercentages.AssignDockPercentages()
                         mobjShape.OnDockShare()
                     End If
                 End If
@@ -210,11 +215,11 @@ Public Class Pivot
                 ' The collection is changed before mblnSharing is stored.
                 If Not mobjShape Is Nothing Then
                     If Value = True Then
-                        mobjShape.PivotCollection.AddPivot(Me)
+                        mobjShape.objDockPercentages.AddPivot(Me)
                     Else
-                        mobjShape.PivotCollection.RemovePivot(Me)
+                        mobjShape.objDockPercentages.RemovePivot(Me)
                     End If
-                    mobjShape.PivotCollection.AssignDockPercentages()
+                    mobjShape.objDockPercentages.AssignDockPercentages()
                     mobjShape.OnDockShare()
                 End If
 
@@ -511,7 +516,7 @@ Public Class Pivot
         ' a shape.
         If mobjPivot Is Nothing = False Then
             If mobjPivot.mblnSharing <> True Then Exit Sub
-            If mobjPivot.Shape Is Nothing = False Then mobjPivot.Shape.PivotCollection.AssignDockPercentages()
+            If mobjPivot.Shape Is Nothing = False Then mobjPivot.Shape.objDockPercentages.AssignDockPercentages()
         End If
     End Sub
 

@@ -59,9 +59,9 @@ Public Class RenderList
         Implements IComparer
 
         Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements IComparer.Compare
-            ' Subtracting x from y sorts by ap in descending order: with x.ap = 2 and y.ap = 5
+            ' Subtracting x from y sorts by ap in descending order: with x.intOrder = 2 and y.intOrder = 5
             ' the result is 3, so y is placed before x.
-            Dim r As Integer = CType(y, Shape).ap - CType(x, Shape).ap
+            Dim r As Integer = CType(y, Shape).intOrder - CType(x, Shape).intOrder
             Return r
         End Function
 

@@ -38,7 +38,7 @@ Public Class Shape
 
     'Path and bounds for the shape. This doesn't factor in rotation
     Friend gpSelectionPath As New GraphicsPath
-    Friend objDockPercentages As New DockPercentages
+    Friend objDockPercentages As New PivotCollection
 
     ''' <summary>
     ''' Opacity is a percentage of this scale. The same value is the default opacity, the
@@ -1634,10 +1634,10 @@ Public Class Shape
             ' Images scale only when AutoScale is set, and then position and size scale per
             ' axis, as for annotations.
             If objImage.AutoScale Then
-                objImage.ptCurrent.X *= scaleX
-                objImage.ptCurrent.Y *= scaleY
-                objImage.rcCurrent.Width *= scaleX
-                objImage.rcCurrent.Height *= scaleY
+                objImage._currentposition.X *= scaleX
+                objImage._currentposition.Y *= scaleY
+                objImage._currentsize.Width *= scaleX
+                objImage._currentsize.Height *= scaleY
             End If
         End While
 
@@ -1986,7 +1986,7 @@ Public Class Shape
     Private Sub mobjAnnotations_AnnotationAdded(ByVal objAnnotation As Object) Handles mobjAnnotations.AnnotationAdded
         ' Annotations added to the collection get this shape as their parent. Dock percentages
         ' are then recalculated before the redraw request.
-        If TypeOf objAnnotation Is Annotation Then DirectCast(objAnnotation, Annotation).Parent = Me
+        If TypeOf objAnnotation Is Annotation Then DirectCast(objAnnotation, Annotation)._Parent = Me
 
         'Reassign the  percentage distance and the selection rectangle.
         objDockPercentages.AssignDockPercentages()

@@ -55,6 +55,19 @@ Public Class Shapes
     End Sub
 
     ''' <summary>
+    ''' Whether adding a shape brings it to the front and renumbers the others. False is the
+    ''' same as SuspendOrder, True the same as ResumeOrder.
+    ''' </summary>
+    Friend Property Sorted() As Boolean
+        Get
+            Return Not mbolDisableZOrder
+        End Get
+        Set(ByVal Value As Boolean)
+            mbolDisableZOrder = Not Value
+        End Set
+    End Property
+
+    ''' <summary>
     ''' Matches by reference with Is. Returns Nothing when the value is not present.
     ''' </summary>
     <Description("Returns the key associated with a value in this collection.")> Public Function KeyFromValue(ByVal Value As Object) As Object
@@ -85,13 +98,13 @@ Public Class Shapes
         ' Starting at Count puts the new shape behind all others, so BringToFront moves every
         ' existing shape back one step. The shape is already in the table by then, so it is
         ' counted too before being set to 0.
-        objShape.mintZOrder = Count
+        objShape.intOrder = Count
         ' A duplicate key throws here. At that point the shape's order has already been changed,
         ' but no handlers have been attached yet.
         MyBase.Add(key, objShape)
         BringToFront(objShape)
         AddAnnotation(objShape)
-        objShape.mobjSHapeKey = key
+        objShape.vntKey = key
 
         'Raise the event
         OnShapeAdded(objShape)
@@ -107,11 +120,11 @@ Public Class Shapes
         ' prototype itself is not added.
         objShape = New Shape(ProtoType)
         objShape.Location = Location
-        objShape.mintZOrder = Count
+        objShape.intOrder = Count
         MyBase.Add(key, objShape)
         BringToFront(objShape)
         AddAnnotation(objShape)
-        objShape.mobjSHapeKey = key
+        objShape.vntKey = key
 
         'Raise the event
         OnShapeAdded(objShape)
@@ -126,11 +139,11 @@ Public Class Shapes
         If Shape Is Nothing Then Throw New Exception("Shape cannot be null reference.")
 
         objShape = Shape
-        objShape.mintZOrder = Count
+        objShape.intOrder = Count
         MyBase.Add(key, Shape)
         BringToFront(objShape)
         AddAnnotation(objShape)
-        objShape.mobjSHapeKey = key
+        objShape.vntKey = key
 
         'Raise the event
         OnShapeAdded(objShape)
@@ -151,7 +164,7 @@ Public Class Shapes
         objShape = Shape
         MyBase.Add(key, Shape)
         AddAnnotation(objShape)
-        objShape.mobjSHapeKey = key
+        objShape.vntKey = key
 
         'Raise the event
         OnShapeAdded(objShape)
@@ -191,9 +204,9 @@ Public Class Shapes
         While objEnumerator.MoveNext()
             objEntry = CType(objEnumerator.Current, DictionaryEntry)
             objItem = CType(objEntry.Value, Shape)
-            If objItem.mintZOrder <= Shape.mintZOrder Then
+            If objItem.intOrder <= Shape.intOrder Then
                 objShape = objItem
-                objShape.mintZOrder += 1
+                objShape.intOrder += 1
             End If
             ' Front is 0. Every shape at or in front of the given one moves back a step, then the
             ' given one takes 0. With A=0, B=1, C=2, bringing C forward gives A=1, B=2, C=3, and
@@ -201,7 +214,7 @@ Public Class Shapes
             objItem = Nothing
         End While
 
-        Shape.mintZOrder = 0
+        Shape.intOrder = 0
 
         OnChangeOrder()
     End Sub
@@ -348,9 +361,9 @@ Public Class Shapes
         While objEnumerator.MoveNext()
             objEntry = CType(objEnumerator.Current, DictionaryEntry)
             objItem = CType(objEntry.Value, Shape)
-            If objItem.mintZOrder >= thisShape.mintZOrder Then
+            If objItem.intOrder >= thisShape.intOrder Then
                 objShape = objItem
-                objShape.mintZOrder += 1
+                objShape.intOrder += 1
             End If
             objItem = Nothing
         End While

@@ -25,7 +25,7 @@ Module ErrorHandlerHelper
         ' Number and source are kept and only the description grows, e.g. source "App", module
         ' "Db", function "Load", text "Fail" gives "[App].Db.Load - Fail". The extra text is
         ' appended with no separator.
-        Err.Raise(Err.Number, Err.Source, szErrSourceDescription & " - " & Err.Description & szAdditionalDescription)
+        Err.Raise(IIf(Err.Number = 0, vbObjectError, Err.Number), Err.Source, szErrSourceDescription & " - " & Err.Description & szAdditionalDescription)
     End If
   End Sub
 

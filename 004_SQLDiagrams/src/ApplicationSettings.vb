@@ -10,7 +10,7 @@ Module ApplicationSettings
     Public Sub ApplicationSettings_Load()
 
         Try
-
+            g_szApplicationBuildVersion = System.Reflection.Assembly.GetExecutingAssembly.GetName.Version.ToString
         Catch
         End Try
 

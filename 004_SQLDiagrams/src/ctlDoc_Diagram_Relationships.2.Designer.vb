@@ -31,8 +31,6 @@ Partial Class ctlDoc_Diagram_Relationships
     Friend WithEvents SaveFileDialog As System.Windows.Forms.SaveFileDialog
     Friend WithEvents mnuDiagram As C1.Win.C1Command.C1CommandMenu
     Private Shared m_bIsMerged As Boolean = False
-    'Display progress of the busy bar to the user.
-    Public Event ProgressChanged As SQLDiagrams_Class_Library.GUI.IDocument.ProgressChangedEventHandler Implements SQLDiagrams_Class_Library.GUI.IDocument.ProgressChanged
     Friend WithEvents C1MainMenu1 As C1.Win.C1Command.C1MainMenu
     Friend WithEvents mnuEdit_DeleteFromDiagram As C1.Win.C1Command.C1Command
     Friend WithEvents PrintDialog As System.Windows.Forms.PrintDialog

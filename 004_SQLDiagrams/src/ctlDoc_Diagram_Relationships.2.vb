@@ -21,7 +21,6 @@ Partial Public Class ctlDoc_Diagram_Relationships
     '-------------------------------------------------------------------------------
     'EVENTS
     '-------------------------------------------------------------------------------
-    Private Event ProgressChanged As GUI.IDocument.ProgressChangedEventHandler Implements GUI.IDocument.ProgressChanged
     '-------------------------------------------------------------------------------
     'MODULE LEVEL VARIABLES
     '-------------------------------------------------------------------------------
@@ -123,13 +122,13 @@ Partial Public Class ctlDoc_Diagram_Relationships
                             Dim pntLocation As Point = New Point(objShape.X + objShape.Width + 80, objShape.Y - 80)
                             objPivot = objLine.AddPivot(1, New Point(pntLocation.X, objShape.Y + objShape.Height \ 2))
                             objPivot.Shape = objShape
-                            objPivot.Anchor = Pivot.AnchorEnum.Centre
+                            objPivot.Anchor = Pivot.AnchorEnum.Both
                             objPivot = objLine.AddPivot(2, pntLocation)
                             objPivot.Shape = objShape
-                            objPivot.Anchor = Pivot.AnchorEnum.Centre
+                            objPivot.Anchor = Pivot.AnchorEnum.Both
                             objPivot = objLine.AddPivot(3, New Point(objShape.X + objShape.Width \ 2, pntLocation.Y))
                             objPivot.Shape = objShape
-                            objPivot.Anchor = Pivot.AnchorEnum.Centre
+                            objPivot.Anchor = Pivot.AnchorEnum.Both
                             ' The docks must match the route: the line leaves on one side and
                             ' returns on the top, where the last added pivot sits.
                             objLine.FirstPivot.Dock = Pivot.DockEnum.Left
@@ -394,11 +393,11 @@ Partial Public Class ctlDoc_Diagram_Relationships
                                 If objPopUpForm.rbTables_Add.Checked Then bIsIncluded = True
                             ' Data types follow the Tables option. Any shape type not listed here
                             ' is never added when a dialog is given.
-                            Case RelationshipsShape.RELATIONSHIPS_SHAPE_TYPE.DataType
+                            Case RelationshipsShape.RELATIONSHIPS_SHAPE_TYPE.USER_DATATYPE
                                 If objPopUpForm.rbTables_Add.Checked Then bIsIncluded = True
-                            Case RelationshipsShape.RELATIONSHIPS_SHAPE_TYPE.UserDefinedFunction
+                            Case RelationshipsShape.RELATIONSHIPS_SHAPE_TYPE.USER_FUNCTION
                                 If objPopUpForm.rbUDFs_Add.Checked Then bIsIncluded = True
-                            Case RelationshipsShape.RELATIONSHIPS_SHAPE_TYPE.StoredProcedure
+                            Case RelationshipsShape.RELATIONSHIPS_SHAPE_TYPE.USER_STOREDPROCEDURE
                                 If objPopUpForm.rbSPs_Add.Checked Then bIsIncluded = True
                             Case RelationshipsShape.RELATIONSHIPS_SHAPE_TYPE.Trigger
                                 If objPopUpForm.rbTriggers_Add.Checked Then bIsIncluded = True

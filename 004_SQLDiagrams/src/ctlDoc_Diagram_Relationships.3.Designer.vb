@@ -638,7 +638,7 @@ Partial Class ctlDoc_Diagram_Relationships
         Me.ERMDiagram.BackColor = System.Drawing.SystemColors.Window
         Me.C1CommandHolder.SetC1ContextMenu(Me.ERMDiagram, Me.C1ContextMenu_Diagram)
         Me.ERMDiagram.ColumnOrientation = Aldeno.ERM.Layouts.Layout.OrientationEnum.Horizontal
-        Me.ERMDiagram.DeleteMode = Aldeno.ERM.Model.DeleteModeEnum.SelectedShape
+        Me.ERMDiagram.DeleteMode = Aldeno.ERM.Model.DeleteModeEnum.DeleteShapesLines
         Me.ERMDiagram.Dock = System.Windows.Forms.DockStyle.Fill
         Me.ERMDiagram.DragScroll = True
         Me.ERMDiagram.DragSelect = True

@@ -242,32 +242,32 @@ Partial Public Class ctlDoc_Diagram_Relationships
             'decide what kind of shape we are dealing with
             Select Case objChildShape.RelationshipShapeType
               ' System tables follow the same Tables radio button as user tables.
-              Case RelationshipsShape.RELATIONSHIPS_SHAPE_TYPE.SystemTables
+              Case RelationshipsShape.RELATIONSHIPS_SHAPE_TYPE.SYSTEM_TABLE
                 If objPopUpForm.rbTables_Remove.Checked = True Then
                   blnOK = True
                 End If
 
-              Case RelationshipsShape.RELATIONSHIPS_SHAPE_TYPE.Tables
+              Case RelationshipsShape.RELATIONSHIPS_SHAPE_TYPE.USER_TABLE
                 If objPopUpForm.rbTables_Remove.Checked = True Then
                   blnOK = True
                 End If
 
-              Case RelationshipsShape.RELATIONSHIPS_SHAPE_TYPE.UDFs
+              Case RelationshipsShape.RELATIONSHIPS_SHAPE_TYPE.USER_FUNCTION
                 If objPopUpForm.rbUDFs_Remove.Checked = True Then
                   blnOK = True
                 End If
 
-              Case RelationshipsShape.RELATIONSHIPS_SHAPE_TYPE.SPs
+              Case RelationshipsShape.RELATIONSHIPS_SHAPE_TYPE.USER_STOREDPROCEDURE
                 If objPopUpForm.rbSPs_Remove.Checked = True Then
                   blnOK = True
                 End If
 
-              Case RelationshipsShape.RELATIONSHIPS_SHAPE_TYPE.Triggers
+              Case RelationshipsShape.RELATIONSHIPS_SHAPE_TYPE.USER_TRIGGER
                 If objPopUpForm.rbTriggers_Remove.Checked = True Then
                   blnOK = True
                 End If
 
-              Case RelationshipsShape.RELATIONSHIPS_SHAPE_TYPE.Views
+              Case RelationshipsShape.RELATIONSHIPS_SHAPE_TYPE.USER_VIEW
                 If objPopUpForm.rbViews_Remove.Checked = True Then
                   blnOK = True
                 End If
@@ -410,18 +410,19 @@ Partial Public Class ctlDoc_Diagram_Relationships
           'only interested in certain node types
           Select Case objTag.NodeType
             ' Folder nodes are ignored on drop.
-            Case GUI.TREEVIEW_NODE_TYPE.Folder
+            ' Folders and objects share SERVER_USERDEFINED; the object-type Select below skips folders.
+            'Case GUI.TREEVIEW_NODE_TYPE.Folder
 
-            Case GUI.TREEVIEW_NODE_TYPE.DatabaseObject
+            Case GUI.TREEVIEW_NODE_TYPE.SERVER_USERDEFINED
               'only interested in certain contained objects
               objItem = objTag.ContainedObject
 
               If Not IsNothing(objItem) Then
                 ' Only objects from SQL Server 2000 servers can be added.
-                If objTag.ParentServerType = Database.Servers.SERVER_TYPE.SQL_2000 Then
+                If objTag.ParentServerType = SERVER_TYPE.SQL_2000 Then
                   'sql2k
                   Select Case objItem.NodeType
-                    Case SQL2k.TREEVIEW_NODE_TYPE.Table, SQL2k.TREEVIEW_NODE_TYPE.SystemTable, SQL2k.TREEVIEW_NODE_TYPE.View, SQL2k.TREEVIEW_NODE_TYPE.SystemView, SQL2k.TREEVIEW_NODE_TYPE.SP, SQL2k.TREEVIEW_NODE_TYPE.SystemSP, SQL2k.TREEVIEW_NODE_TYPE.UDF, SQL2k.TREEVIEW_NODE_TYPE.Trigger
+                    Case SQL2k.TREEVIEW_NODE_TYPE.Table, SQL2k.TREEVIEW_NODE_TYPE.TABLE, SQL2k.TREEVIEW_NODE_TYPE.View, SQL2k.TREEVIEW_NODE_TYPE.VIEW, SQL2k.TREEVIEW_NODE_TYPE.STORED_PROCEDURE, SQL2k.TREEVIEW_NODE_TYPE.STORED_PROCEDURE, SQL2k.TREEVIEW_NODE_TYPE.FUNCTION, SQL2k.TREEVIEW_NODE_TYPE.Trigger
                       'create object
                       Dim objDatabaseObject As DatabaseObject = objItem
 
@@ -430,7 +431,7 @@ Partial Public Class ctlDoc_Diagram_Relationships
                       Me.ERMDiagram.SuspendModel()
 
                       'now add item to diagram
-                      Dim objShape As RelationshipsShape = AddObjectToDiagram(SERVER_TYPE.SQL_2000, objDatabaseObject.DBManager.Server, objDatabaseObject.DBManager.DatabaseName, objDatabaseObject.DBManager.MapTreeviewObjectTypeToRelationshipsShapeType(objItem.NodeType), objDatabaseObject.Name, objDatabaseObject.Owner, Nothing)
+                      Dim objShape As RelationshipsShape = AddObjectToDiagram(SERVER_TYPE.SQL_2000, objDatabaseObject.DBManager.ServerName, objDatabaseObject.DBManager.DatabaseName, objDatabaseObject.DBManager.MapTreeviewObjectTypeToRelationshipsShapeType(objItem.NodeType), objDatabaseObject.Name, objDatabaseObject.Owner, Nothing)
 
                       If Not IsNothing(objShape) Then
                         ' DragEventArgs X and Y are screen coordinates; the parent's offset is

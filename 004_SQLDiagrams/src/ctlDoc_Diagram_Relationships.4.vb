@@ -224,7 +224,7 @@ Partial Public Class ctlDoc_Diagram_Relationships
 
         Try
 
-            ShowHideShapes(RelationshipsShape.RELATIONSHIPS_SHAPE_TYPE.STORED_PROCEDURE, mnuDiagram_ShowHideShapes_SPs.Checked)
+            ShowHideShapes(RelationshipsShape.RELATIONSHIPS_SHAPE_TYPE.USER_STOREDPROCEDURE, mnuDiagram_ShowHideShapes_SPs.Checked)
 
         Catch objException As Exception
             ErrorHandlerHelper.RaiseError(MyBase.Name, "mnuDiagram_ShowHideShapes_SPs_Click", "", "")
@@ -236,7 +236,7 @@ Partial Public Class ctlDoc_Diagram_Relationships
 
         Try
 
-            ShowHideShapes(RelationshipsShape.RELATIONSHIPS_SHAPE_TYPE.USERDEFINED_FUNCTION, mnuDiagram_ShowHideShapes_Functions.Checked)
+            ShowHideShapes(RelationshipsShape.RELATIONSHIPS_SHAPE_TYPE.USER_FUNCTION, mnuDiagram_ShowHideShapes_Functions.Checked)
 
         Catch objException As Exception
             ErrorHandlerHelper.RaiseError(MyBase.Name, "mnuDiagram_ShowHideShapes_Functions_Click", "", "")
@@ -260,7 +260,7 @@ Partial Public Class ctlDoc_Diagram_Relationships
 
         Try
 
-            ShowHideLines(RelationshipsLine.RELATIONSHIP_TYPE.FOREIGN_KEY, mnuDiagram_ShowHideRelationships_Constraints.Checked)
+            ShowHideLines(RelationshipsLine.RELATIONSHIP_TYPE.CONSTRAINT, mnuDiagram_ShowHideRelationships_Constraints.Checked)
 
         Catch objException As Exception
             ErrorHandlerHelper.RaiseError(MyBase.Name, "mnuDiagram_ShowHideRelationships_Constraints_Click", "", "")
@@ -272,7 +272,7 @@ Partial Public Class ctlDoc_Diagram_Relationships
 
         Try
 
-            ShowHideLines(RelationshipsLine.RELATIONSHIP_TYPE.DEPENDENCY, mnuDiagram_ShowHideRelationships_Depends.Checked)
+            ShowHideLines(RelationshipsLine.RELATIONSHIP_TYPE.DEPENDS, mnuDiagram_ShowHideRelationships_Depends.Checked)
 
         Catch objException As Exception
             ErrorHandlerHelper.RaiseError(MyBase.Name, "mnuDiagram_ShowHideRelationships_Depends_Click", "", "")

@@ -141,7 +141,12 @@ Public Class frmException
 
             End With
 
-            btaResponse = objWebClient.UploadValues("http://active.lorrero.com/errorreports_add.asp", "POST", objFields)
+            ' The address is the ErrorReportUrl setting (appSettings in SQLDiagrams.exe.config); without
+            ' one, the web service's own address.
+            Dim szErrorReportUrl As String = System.Configuration.ConfigurationManager.AppSettings("ErrorReportUrl")
+            If szErrorReportUrl = "" Then szErrorReportUrl = "http://active.lorrero.com/errorreports_add.asp"
+
+            btaResponse = objWebClient.UploadValues(szErrorReportUrl, "POST", objFields)
 
             lblErrorDescription.Text = "Report sent."
 

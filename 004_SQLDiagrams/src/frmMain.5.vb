@@ -91,8 +91,8 @@ Partial Public Class frmMain
 
     Private Sub Timer_Overview_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer_Overview.Tick
         ' This handler has no Try, so an exception here escapes the tick. In sync modes other
-        ' than UserSync the overview is only repainted.
-        If Overview.Model.SyncMode = Aldeno.ERM.Model.SyncModeEnum.UserSync Then Overview.Update()
+        ' than SyncModeNormal the overview is only repainted.
+        If Overview.Model.SyncMode = Aldeno.ERM.Model.SyncModeEnum.SyncModeNormal Then Overview.Update()
         Overview.Invalidate()
     End Sub
 
@@ -281,7 +281,7 @@ Partial Public Class frmMain
                         'Loading the DBManager
                         ctlDBManager_MSSQL2000 = CType(CType(ndExistingServer.Tag, TreeViewNodeContainer).ContainedObject, Servers.SQL2k.DBManager)
                         'Actual check
-                        If CType(ctlDBManager_MSSQL2000, Servers.Server).Server = szName Then
+                        If CType(ctlDBManager_MSSQL2000, Servers.Server).ServerName = szName Then
                             ' A duplicate stops here, before the node, the project entry and
                             ' the group expansion.
                             MsgBox("Server " & szName & " already exists in the " & szServerGroupName & " server group.", MsgBoxStyle.Exclamation, Application.ProductName)
@@ -296,7 +296,7 @@ Partial Public Class frmMain
                     ' brackets, so "SRV1" gives "SRV1 [MSSQL 2000]".
                     ndServer = ndServerGroup.Nodes.Add(szServerGroupName & "_" & TREEVIEW_NODE_TYPE.TYPE_SERVER & "_" & szName, szName & " [MSSQL 2000]")
                     With ndServer
-                        .LeftImages.Add(TREEVIEW_ICON.ID_SERVER)
+                        .LeftImages.Add(TREEVIEW_ICON.SERVER_RUNNING)
                         objTNC = New TreeViewNodeContainer(TREEVIEW_NODE_TYPE.TYPE_SERVER, Servers.SERVER_TYPE.MSSQL_2000)
                         With objTNC
                             .ContainedObject = ctlDBManager_MSSQL2000
@@ -312,13 +312,13 @@ Partial Public Class frmMain
                     If bAddToProject Then g_objProject.AddServer(szServerGroupName, Servers.SERVER_TYPE.MSSQL_2000, szName, szLogin, szPassword)
 
                     'Choosing the right folder for the Databases
-                    objFolder_Databases = New Folder(ctlDBManager_MSSQL2000, Servers.SQL2k.TREEVIEW_NODE_TYPE.TYPE_DATABASES_FOLDER)
+                    objFolder_Databases = New Folder(ctlDBManager_MSSQL2000, Servers.SQL2k.TREEVIEW_NODE_TYPE.FOLDER_DATABASES)
 
                     'Adds its databases folder
                     'Temporarily - FAKE folder (only for the databases case)
                     ndDatabases = ndServer.Nodes.Add("", "Databases")
                     With ndDatabases
-                        .LeftImages.Add(TREEVIEW_ICON.ID_DATABASE_ELEMENT)
+                        .LeftImages.Add(TREEVIEW_ICON.FOLDER)
                         objTNC = New TreeViewNodeContainer(TREEVIEW_NODE_TYPE.TYPE_FOLDER, Servers.SERVER_TYPE.MSSQL_2000)
                         .Tag = objTNC
                         With objTNC
@@ -434,7 +434,7 @@ Partial Public Class frmMain
                     ' Only database and folder nodes load lazily. HasPopulatedChildren is set
                     ' only after TreeView_Populate returns, so if population throws, the flag
                     ' stays False and the next expand tries again.
-                    Case TREEVIEW_NODE_TYPE.TYPE_DATABASE, TREEVIEW_NODE_TYPE.TYPE_FOLDER
+                    Case TREEVIEW_NODE_TYPE.SERVER_DATABASE, TREEVIEW_NODE_TYPE.TYPE_FOLDER
 
                         'If not populated already - populating children now
                         If Not .HasPopulatedChildren Then
@@ -498,9 +498,9 @@ Partial Public Class frmMain
                                 'Supplies functionality for MSSQL2000
                                 Case Servers.SERVER_TYPE.MSSQL_2000
                                     Select Case objModel.NodeType
-                                        Case Models.MODEL_TYPE.TABLE, Models.MODEL_TYPE.VIEWS, Models.MODEL_TYPE.STORED_PROCEDURES, _
-                                        Models.MODEL_TYPE.DEFAULTS, Models.MODEL_TYPE.RULES, Models.MODEL_TYPE.TRIGGERS, _
-                                        Models.MODEL_TYPE.USER_DEFINED_DATA_TYPES, Models.MODEL_TYPE.USER_DEFINED_FUNCTIONS
+                                        Case Servers.SQL2k.TREEVIEW_NODE_TYPE.TABLE, Servers.SQL2k.TREEVIEW_NODE_TYPE.VIEW, Servers.SQL2k.TREEVIEW_NODE_TYPE.STORED_PROCEDURE, _
+                                        Servers.SQL2k.TREEVIEW_NODE_TYPE.DEFAULT, Servers.SQL2k.TREEVIEW_NODE_TYPE.RULE, Servers.SQL2k.TREEVIEW_NODE_TYPE.TRIGGER, _
+                                        Servers.SQL2k.TREEVIEW_NODE_TYPE.DATATYPE, Servers.SQL2k.TREEVIEW_NODE_TYPE.FUNCTION
 
                                             'Show the relationships diagram of the model
                                             mnuView_OpenRelationshipsDiagram.PerformClick()
@@ -509,7 +509,7 @@ Partial Public Class frmMain
                                     End Select
                             End Select
 
-                        Case TREEVIEW_NODE_TYPE.TYPE_TEMPLATE
+                        Case TREEVIEW_NODE_TYPE.DIAGRAM
 
                             'Loads the template
                             mnuView_Open.PerformClick()
@@ -578,7 +578,7 @@ Partial Public Class frmMain
             ' Me.TreeView.Nodes(0) as the server groups folder. The root's container holds
             ' g_objProject.
             With CType(TreeView.Nodes(0), Infragistics.Win.UltraWinTree.UltraTreeNode)
-                .LeftImages.Add(TREEVIEW_ICON.ID_SERVERFOLDER)
+                .LeftImages.Add(TREEVIEW_ICON.DATABASE_SERVERS)
 
                 'Also adds the new Node's Tag into it
                 .Tag = New TreeViewNodeContainer(TREEVIEW_NODE_TYPE.TYPE_ROOT_SERVERS_FOLDER, Servers.SERVER_TYPE.UNDEFINED, g_objProject)

@@ -490,7 +490,7 @@ Partial Public Class frmMain
                             Case Database.Servers.SERVER_TYPE.eServer_SQL2k
                                 Dim objServer As Database.Servers.SQL2k.DBManager
                                 objServer = CType(objContainer.ContainedObject, Database.Servers.SQL2k.DBManager)
-                                strServerName = objServer.Server
+                                strServerName = objServer.ServerName
                                 objServer = Nothing
                         End Select
 
@@ -498,7 +498,7 @@ Partial Public Class frmMain
                         ' SQL2k, strServerName stays Nothing.
                         g_objProject.DeleteServer(TreeView.SelectedNodes(0).Parent.Text, strServerName)
                         TreeView.SelectedNodes(0).Remove()
-                    Case TREEVIEW_NODE_TYPE.eDatabaseDiagram
+                    Case TREEVIEW_NODE_TYPE.DIAGRAM
                         Dim objDBNode As UltraTreeNode
                         Dim objServerNode As UltraTreeNode
                         Dim objServer As Database.Servers.Server
@@ -508,15 +508,15 @@ Partial Public Class frmMain
                         ' database node supplies the server and database, and its ancestor group
                         ' node supplies the group. If any of these cannot be found, nothing is
                         ' deleted from the project or the tree.
-                        objDBNode = MyHelper.GetParentDatabaseNode(TreeView.SelectedNodes(0))
+                        objDBNode = General.MyHelper.GetParentDatabaseNode(TreeView.SelectedNodes(0))
                         If IsNothing(objDBNode) = False Then
                             objServer = CType(CType(objDBNode.Tag, TreeViewNodeContainer).ContainedObject, Database.Servers.Server)
                             If IsNothing(objServer) = False Then
-                                strSrvName = objServer.Server
+                                strSrvName = objServer.ServerName
                                 strDBName = objServer.DatabaseName
                                 strDgName = TreeView.SelectedNodes(0).Text
 
-                                objServerNode = MyHelper.GetParentServerGroupNode(objDBNode)
+                                objServerNode = General.MyHelper.GetParentServerGroupNode(objDBNode)
                             End If
                         End If
 

@@ -42,7 +42,7 @@ Partial Public Class frmMain
                     ' The Tag is read as a TreeViewNodeContainer. A node without one ends in an
                     ' exception that is reported through RaiseError.
                     Select Case objNodeContainer.NodeType
-                        Case TREEVIEW_NODE_TYPE.PROJECT
+                        Case TREEVIEW_NODE_TYPE.SERVERS_ROOT
                             e.Visible = False
                         Case TREEVIEW_NODE_TYPE.SERVERS_GROUP
                             mnuEdit_Delete.Text = "Delete Servers Group"
@@ -260,16 +260,16 @@ Partial Public Class frmMain
                 ' document without a TabStrip is treated as closed, and a new one is built.
                 If (IsNothing(objNodeContainer.MDIDocument) OrElse _
                     IsNothing(objNodeContainer.MDIDocument.TabStrip)) Then
-                    objParentDatabaseNode = MyHelper.GetParentDatabaseNode(Me.TreeView.SelectedNodes(0))
+                    objParentDatabaseNode = General.MyHelper.GetParentDatabaseNode(Me.TreeView.SelectedNodes(0))
                     If (Not IsNothing(objParentDatabaseNode)) Then
                         Dim objServer As Server
                         objServer = CType(objParentDatabaseNode.Tag, TreeViewNodeContainer).ContainedObject
                         If (Not IsNothing(objServer)) Then
-                            strServer = objServer.Server
+                            strServer = objServer.ServerName
                             strDatabase = objServer.DatabaseName
                             strName = Me.TreeView.SelectedNodes.Item(0).Text
 
-                            objParentServerGroupNode = MyHelper. _
+                            objParentServerGroupNode = General.MyHelper. _
                                 GetParentServerGroupNode(objParentDatabaseNode)
                         End If
                     End If
@@ -384,7 +384,7 @@ Partial Public Class frmMain
 
                                                     objShape = objDiagramCtl. _
                                                          AddObjectToDiagram(SERVER_TYPE.MS_SQL_SERVER, _
-                                                                        objDatabaseObject.DBManager.Server, _
+                                                                        objDatabaseObject.DBManager.ServerName, _
                                                                         objDatabaseObject.DBManager.DatabaseName, _
                                                                         objDatabaseObject.DBManager.MapTreeviewObjectTypeToRelationshipsShapeType _
                                                                               (objContainedObject.NodeType), _
@@ -475,8 +475,8 @@ Partial Public Class frmMain
                                         ' both menu paths share one code path. CDM and PDM
                                         ' diagrams do nothing.
                                         mnuView_OpenRelationshipsDiagram.PerformClick()
-                                    Case DIAGRAM_TYPE.CDM   'Not implemented.
-                                    Case DIAGRAM_TYPE.PDM   'Not implemented.
+                                    Case DIAGRAM_TYPE.DATA_MODEL   'Not implemented.
+                                    Case DIAGRAM_TYPE.DATA_MODEL   'Not implemented.
                                 End Select
                             End If
                             objDiagramObject = Nothing
@@ -564,17 +564,17 @@ Partial Public Class frmMain
 
             Dim objServer As Server
 
-            objParentDatabaseNode = MyHelper.GetParentDatabaseNode(Me.TreeView.SelectedNodes(0))
+            objParentDatabaseNode = General.MyHelper.GetParentDatabaseNode(Me.TreeView.SelectedNodes(0))
             If (Not IsNothing(objParentDatabaseNode)) Then
                 objServer = CType(CType(objParentDatabaseNode.Tag, _
                             TreeViewNodeContainer).ContainedObject, Server)
                 If (Not IsNothing(objServer)) Then
                     Dim strNewDiagramName As String
-                    strServer = objServer.Server
+                    strServer = objServer.ServerName
                     strDatabase = objServer.DatabaseName
                     strNewDiagramName = Me.TreeView.SelectedNodes(0).Text
 
-                    objParentServerGroupNode = MyHelper. _
+                    objParentServerGroupNode = General.MyHelper. _
                         GetParentServerGroupNode(objParentDatabaseNode)
                 End If
             End If
@@ -655,7 +655,7 @@ Partial Public Class frmMain
                 If (Me.TreeView.SelectedNodes.Count > 0) Then
                     objNodeContainer = Me.TreeView.SelectedNodes.Item(0).Tag
                     Select Case objNodeContainer.NodeType
-                        Case TREEVIEW_NODE_TYPE.OBJECT
+                        Case TREEVIEW_NODE_TYPE.SERVER_DATABASE
                             objRightClickedNode = objNodeContainer.ContainedObject
                             ' Every condition must hold. A node with no contained object stops the
                             ' check before NodeType is read.

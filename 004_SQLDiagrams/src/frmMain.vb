@@ -130,6 +130,7 @@ Partial Public Class frmMain
     <STAThread()> Public Shared Sub Main()
         ' Application.Run blocks until this form closes. Closing the main window ends the message
         ' loop and lets the process exit.
+        ApplicationSettings_Load()
         Application.Run(New frmMain)
     End Sub
     Friend WithEvents DockPanel_ProjectExplorer As DockingSuite.DockPanel

@@ -1,5 +1,5 @@
-Imports SQLDiagrams.SQLDiagrams_Class_Library.Database.Servers
-Imports SQLDiagrams.SQLDiagrams_Class_Library
+Imports SQLDiagrams_Class_Library.Database.Servers
+Imports SQLDiagrams_Class_Library
 
 
 Partial Public Class frmServer_NewRegistration
@@ -27,7 +27,7 @@ Partial Public Class frmServer_NewRegistration
             Select Case cbServerType.SelectedIndex
 
                 Case 0
-                    Dim objSqlServerRegistrationControl As SQLDiagrams.SQLDiagrams_Class_Library.Database.Servers.SQL2k.ctlServerRegistration_SQL2k
+                    Dim objSqlServerRegistrationControl As SQLDiagrams_Class_Library.Database.Servers.SQL2k.ctlServerRegistration_SQL2k
 
                     objSqlServerRegistrationControl = New SQLDiagrams_Class_Library.Database.Servers.SQL2k.ctlServerRegistration_SQL2k
                     If objSqlServerRegistrationControl.ValidateRequirements(sErr) = False Then
@@ -62,7 +62,7 @@ Partial Public Class frmServer_NewRegistration
 
                     ' OK and the constructor read only the first panel control, which must
                     ' implement IServerRegistrationControl.
-                    With CType(pnlServerConnection.Controls(0), SQLDiagrams.SQLDiagrams_Class_Library.Database.Servers.IServerRegistrationControl)
+                    With CType(pnlServerConnection.Controls(0), SQLDiagrams_Class_Library.Database.Servers.IServerRegistrationControl)
                         If .ValidateSettings = True Then
                             Me.Close()
                         Else
@@ -103,7 +103,7 @@ Partial Public Class frmServer_NewRegistration
 
                 If IsNothing(Me.pnlServerConnection.Controls(0)) = False Then
 
-                    With CType(Me.pnlServerConnection.Controls(0), SQLDiagrams.SQLDiagrams_Class_Library.Database.Servers.IServerRegistrationControl)
+                    With CType(Me.pnlServerConnection.Controls(0), SQLDiagrams_Class_Library.Database.Servers.IServerRegistrationControl)
                         .Populate(objServer)
                         ' When editing an existing registration the server type stays fixed.
                         Me.cbServerType.Enabled = False

@@ -250,9 +250,15 @@ Namespace C1.Win.C1Command
             C1Render.Fill(Me.Items, m_colLinks.Entries(), True, 0)
         End Sub
 
+        ''' <summary>
+        ''' On an MDI parent the menu bar is the form's main menu, so a maximized child's window
+        ''' buttons show on it.
+        ''' </summary>
         Protected Overrides Sub OnHandleCreated(ByVal e As EventArgs)
             MyBase.OnHandleCreated(e)
-            WatchMdiChildren(Me.FindForm())
+            Dim objForm As Form = Me.FindForm()
+            WatchMdiChildren(objForm)
+            If objForm IsNot Nothing AndAlso objForm.IsMdiContainer AndAlso objForm.MainMenuStrip Is Nothing Then objForm.MainMenuStrip = Me
         End Sub
 
         Private Sub WatchMdiChildren(ByVal objForm As Form)

@@ -115,7 +115,7 @@ Public NotInheritable Class UndoPoint
     '* Private variables and properties
     '***************************************
     Private mType As UndoTypeEnum
-    Private mObjectType As Type
+    Friend mObjectType As Type
 
     '**************************************
     '* Constructors
@@ -392,10 +392,8 @@ Public Class UndoList
         'If undo then at start the exit
         If Undo Then
 
-            ' The pointer moves before the item is read, so the point applied is the one at the
-            ' new position.
-            If mintUndoPointer <= 0 Then Return
-            mintUndoPointer -= 1
+            ' The current point is reversed, then the pointer steps back past it.
+            If mintUndoPointer < 0 Then Return
 
         Else
 
@@ -413,12 +411,27 @@ Public Class UndoList
 
         'Get the undo item
         Dim undoAt As UndoPoint = CType(MyBase.Item(mintUndoPointer), UndoPoint)
+        Dim enmAction As UndoPoint.UndoActionEnum = undoAt.Action
+        Dim strXML As String = undoAt.XML
+
+        If Undo Then
+            ' A point holds the item as it was after the change, so an edit goes back to the
+            ' snapshot recorded before it for the same item.
+            strXML = PreviousXML(undoAt, mintUndoPointer - 1)
+            mintUndoPointer -= 1
+        ElseIf enmAction = UndoPoint.UndoActionEnum.Add Then
+            ' Redo makes the change again: an add adds the snapshot back, a remove removes it,
+            ' and an edit takes its own snapshot.
+            enmAction = UndoPoint.UndoActionEnum.Remove
+        ElseIf enmAction = UndoPoint.UndoActionEnum.Remove Then
+            enmAction = UndoPoint.UndoActionEnum.Add
+        End If
 
         With undoAt
 
             If .UndoType = UndoPoint.UndoTypeEnum.UndoShape Then
 
-                Select Case .Action
+                Select Case enmAction
 
                     Case UndoPoint.UndoActionEnum.Add
                         ' An add is reversed by removing the item. A remove is reversed by
@@ -426,11 +439,13 @@ Public Class UndoList
                         Shapes.Remove(.Key)
 
                     Case UndoPoint.UndoActionEnum.Edit
-                        Shapes(.Key).Deserialize(.XML)
+                        If strXML Is Nothing Then Exit Select
+                        Shapes(.Key).Deserialize(strXML)
                         UpdateConnectedLines(.Key, Lines, Shapes(.Key))
 
                     Case UndoPoint.UndoActionEnum.Remove
-                        Dim shpAt As New Shape(.XML)
+                        ' Rebuilt as the type that was recorded, such as a FlowShape.
+                        Dim shpAt As Shape = CType(Activator.CreateInstance(.mObjectType, New Object() {.XML}), Shape)
                         ' Attached lines are updated against the rebuilt shape before it is put
                         ' back into Shapes.
                         UpdateConnectedLines(.Key, Lines, shpAt)
@@ -440,14 +455,15 @@ Public Class UndoList
 
             ElseIf .UndoType = UndoPoint.UndoTypeEnum.UndoLine Then
 
-                Select Case .Action
+                Select Case enmAction
 
                     Case UndoPoint.UndoActionEnum.Add
                         Lines.Remove(.Key)
 
                     Case UndoPoint.UndoActionEnum.Edit
                         ' Lines are rebuilt against the current Shapes collection.
-                        Lines(.Key).Deserialize(.XML, Shapes)
+                        If strXML Is Nothing Then Exit Select
+                        Lines(.Key).Deserialize(strXML, Shapes)
 
                     Case UndoPoint.UndoActionEnum.Remove
                         Dim linAt As New Line(.XML, Shapes)
@@ -473,6 +489,23 @@ Public Class UndoList
         mblnSuspendUndo = False
 
     End Sub
+
+    ''' <summary>
+    ''' The snapshot of the newest point at or before Index for the same item as Point, or
+    ''' Nothing when there is none.
+    ''' </summary>
+    Private Function PreviousXML(ByVal Point As UndoPoint, ByVal Index As Integer) As String
+
+        Dim undoAt As UndoPoint
+
+        For Index = Index To 0 Step -1
+            undoAt = CType(MyBase.Item(Index), UndoPoint)
+            If undoAt.UndoType = Point.UndoType AndAlso undoAt.Key.Equals(Point.Key) Then Return undoAt.XML
+        Next
+
+        Return Nothing
+
+    End Function
 
     ''' <summary>
     ''' Calls Update once on every line that has a pivot attached to a shape with the given key.

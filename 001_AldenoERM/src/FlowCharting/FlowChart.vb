@@ -51,6 +51,9 @@ Namespace FlowCharting
             ' keeps the two in step.
             mobjFlowChartRender.Columns = mobjColumns
 
+            ' The designer settings go to the flowchart renderer, so they come after it is set.
+            InitializeComponent()
+
         End Sub
 
 #End Region
@@ -1483,7 +1486,7 @@ Namespace FlowCharting
             ' Returns the first column whose caption contains the point, or Nothing when none
             ' does.
             For Each objColumn As Column In mobjColumns
-                If objColumn.Annotation.Rectangle.Contains(Point.X, Point.Y) Then
+                If objColumn.Annotation._InternalRectangle.Contains(Point.X, Point.Y) Then
                     Return objColumn.Annotation
                 End If
             Next

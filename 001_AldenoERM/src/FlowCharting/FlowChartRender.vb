@@ -107,11 +107,11 @@ Public Class FlowChartRender
                     If objColumnOrientation = Layouts.Layout.OrientationEnum.Vertical Then
 
                         ' The annotation location is relative to the start of its own band.
-                        objAnnotation.ActualLocation = New PointF(objAnnotation.Location.X + a, objAnnotation.Location.Y)
+                        objAnnotation._InternalLocation = New PointF(objAnnotation.Location.X + a, objAnnotation.Location.Y)
 
                     Else
 
-                        objAnnotation.ActualLocation = New PointF(objAnnotation.Location.X, objAnnotation.Location.Y + a)
+                        objAnnotation._InternalLocation = New PointF(objAnnotation.Location.X, objAnnotation.Location.Y + a)
 
                     End If
 
@@ -119,12 +119,12 @@ Public Class FlowChartRender
                     ' string.
                     If objAnnotation.TextRectangle.Width = 0 OrElse objAnnotation.TextRectangle.Height = 0 Then
 
-                        objAnnotation.ActualTextRectangle = New RectangleF(objAnnotation.ActualLocation, objGraphics.MeasureString(objAnnotation.Text, objAnnotation.Font))
-                        objTextRectangle = New RectangleF(New PointF(0, 0), objAnnotation.ActualTextRectangle.Size)
+                        objAnnotation._InternalRectangle = New RectangleF(objAnnotation._InternalLocation, objGraphics.MeasureString(objAnnotation.Text, objAnnotation.Font))
+                        objTextRectangle = New RectangleF(New PointF(0, 0), objAnnotation._InternalRectangle.Size)
 
                     Else
 
-                        objAnnotation.ActualTextRectangle = New RectangleF(objAnnotation.ActualLocation, objAnnotation.TextRectangle.Size)
+                        objAnnotation._InternalRectangle = New RectangleF(objAnnotation._InternalLocation, objAnnotation.TextRectangle.Size)
                         objTextRectangle = New RectangleF(0, 0, objAnnotation.TextRectangle.Width, objAnnotation.TextRectangle.Height)
 
                     End If
@@ -133,7 +133,7 @@ Public Class FlowChartRender
                     ' annotation location. Rotation therefore turns about the text's top-left.
                     objRectangle = Rectangle.Round(objTextRectangle)
 
-                    objGraphics.TranslateTransform(objAnnotation.ActualLocation.X, objAnnotation.ActualLocation.Y)
+                    objGraphics.TranslateTransform(objAnnotation._InternalLocation.X, objAnnotation._InternalLocation.Y)
                     objGraphics.RotateTransform(objAnnotation.Rotation)
 
                     If objAnnotation.ShowBackcolor Then
@@ -179,7 +179,7 @@ Public Class FlowChartRender
                     ' The transforms are undone in reverse order, so later bands and the children
                     ' draw untransformed.
                     objGraphics.RotateTransform(-objAnnotation.Rotation)
-                    objGraphics.TranslateTransform(-objAnnotation.ActualLocation.X, -objAnnotation.ActualLocation.Y)
+                    objGraphics.TranslateTransform(-objAnnotation._InternalLocation.X, -objAnnotation._InternalLocation.Y)
 
                 End If
 

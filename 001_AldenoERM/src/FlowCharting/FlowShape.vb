@@ -173,11 +173,14 @@ Namespace FlowCharting
 
         End Function
 
-        Private Sub DeSerialize(ByVal value As String)
+        Public Overrides Sub Deserialize(ByVal value As String)
             Dim rootnode, curnode As XmlNode
             Dim xmldoc As New XmlDocument
             Dim shapeType As FlowShapeType
             Dim shapeSize As Size
+
+            ' The shape part first, so an undo point restores the whole flowshape.
+            MyBase.Deserialize(value)
 
             'Load the data
             xmldoc.XmlResolver = Nothing

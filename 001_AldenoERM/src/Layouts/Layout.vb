@@ -42,9 +42,9 @@ Namespace Layouts
                 If _Orientation = OrientationEnum.Vertical Then
                     ' CInt rounds the difference, so positions less than half a unit apart compare
                     ' equal.
-                    Return CInt((A.Element.Location.X - B.Element.Location.X))
+                    Return CInt((A.Shape.Location.X - B.Shape.Location.X))
                 Else
-                    Return CInt((A.Element.Location.Y - B.Element.Location.Y))
+                    Return CInt((A.Shape.Location.Y - B.Shape.Location.Y))
                 End If
 
             End Function
@@ -412,17 +412,17 @@ Namespace Layouts
 
             ' Complete marks visited nodes so that shared children and cycles are counted once per
             ' base.
-            _Nodes.Item(Child.Key).Complete = True
+            _Nodes.Item(Child.Key).Assigned = True
 
             '//Get the next tier children, return for the parent
             ChildrenEnumerator = Child.ChildNodes.GetEnumerator
             Do While ChildrenEnumerator.MoveNext
                 Parent = CType(ChildrenEnumerator.Value, Node)
 
-                If Not _Nodes.Item(Parent.Key).Complete Then
+                If Not _Nodes.Item(Parent.Key).Assigned Then
 
                     '//Recalurse the layout from the bottom up
-                    _Nodes.Item(Parent.Key).Complete = True
+                    _Nodes.Item(Parent.Key).Assigned = True
                     GetDepths(Parent, Base)
 
                 End If
@@ -460,7 +460,7 @@ Namespace Layouts
 
             ' The start node is level 1. Level 0 is left for nodes the start cannot reach.
             n.Level = 1
-            n.Children = 1
+            n.Traverse = 1
 
             If n.ChildNodes.Count = 0 Then Exit Sub
 
@@ -479,7 +479,7 @@ Namespace Layouts
             Do While ParentsEnumerator.MoveNext
                 Child = CType(ParentsEnumerator.Value, Node)
 
-                Child.Children += 1
+                Child.Traverse += 1
                 ' A node's level is at least one below its deepest parent found so far, so it ends
                 ' up on the longest path from the start.
                 If Child.Level <= Parent.Level Then Child.Level = Parent.Level + 1
@@ -493,7 +493,7 @@ Namespace Layouts
                 Child = CType(ParentsEnumerator.Value, Node)
                 ' Children counts how often a node has been reached. Stopping at the node count
                 ' bounds the recursion when the links form a cycle.
-                If Child.ChildNodes.Count > 0 AndAlso Child.Children < MaximumLevels Then GetChildLevels(Child)
+                If Child.ChildNodes.Count > 0 AndAlso Child.Traverse < MaximumLevels Then GetChildLevels(Child)
 
             Loop
 
@@ -527,7 +527,7 @@ Namespace Layouts
                 GetTreeLayout(Current, Angle, MinimumTension, MaximumTension, Current.Depth, Current.Depth)
 
                 '//Increment
-                Current.Complete = True
+                Current.Assigned = True
 
                 '//Select the next node
                 Current = DeepestNode(_Nodes, _Nodes.Count)
@@ -545,7 +545,7 @@ Namespace Layouts
                     ChildNodesEnumerator = Current.ChildNodes.GetEnumerator
                     Do While ChildNodesEnumerator.MoveNext
                         Dim Node As Node = CType(ChildNodesEnumerator.Value, Node)
-                        If Node.Complete Then
+                        If Node.Assigned Then
                             Parent = Node
                             Exit Do
                         End If
@@ -560,7 +560,7 @@ Namespace Layouts
                         NodesEnumerator = _Nodes.GetEnumerator
                         Do While NodesEnumerator.MoveNext
                             Dim Node As Node = CType(NodesEnumerator.Value, Node)
-                            If Node.Complete Then
+                            If Node.Assigned Then
                                 If Parent Is Nothing Then
                                     Parent = Node
                                 Else
@@ -577,7 +577,7 @@ Namespace Layouts
                     ' The next tree starts one MaximumTension away from its anchor, along the
                     ' anchor's angle, and that angle also becomes the start angle for the next
                     ' tree.
-                    Current.Location = CalcRadial(Parent.Position, Parent.Angle, MaximumTension)
+                    Current.Location = CalcRadial(Parent.Location, Parent.Angle, MaximumTension)
 
                     '//Straighten these points out a bit so it does nots squash the map
                     Angle = Parent.Angle
@@ -656,10 +656,10 @@ Namespace Layouts
                 If AdjustedTension > MaxTension Then AdjustedTension = MaxTension
 
                 '//Get the new location
-                Node.Position = CalcRadial(Child.Position, ChildAngle, AdjustedTension)
+                Node.Location = CalcRadial(Child.Location, ChildAngle, AdjustedTension)
 
                 '//Increment the complete status
-                Node.Complete = True
+                Node.Assigned = True
                 ' Marking the node complete is what makes DeepestNode move on to the next child,
                 ' so without it this loop would never end.
                 n += 1
@@ -756,18 +756,18 @@ Namespace Layouts
 
                         ' Adding half of (LevelSize - Size) centres a smaller shape within the
                         ' largest shape of its level.
-                        Node.Position = New PointF(dx * Levels + (LevelSize.Width - Size.Width) \ 2, Start - Size.Height \ 2)
+                        Node.Location = New PointF(dx * Levels + (LevelSize.Width - Size.Width) \ 2, Start - Size.Height \ 2)
                         Start += dy
 
                     Else
 
-                        Node.Position = New PointF(Start - Size.Width \ 2, dy * Levels + (LevelSize.Height - Size.Height) \ 2)
+                        Node.Location = New PointF(Start - Size.Width \ 2, dy * Levels + (LevelSize.Height - Size.Height) \ 2)
                         Start += dx
 
                     End If
 
                     '//Increment
-                    Node.Complete = True
+                    Node.Assigned = True
 
                 Next
 
@@ -808,18 +808,18 @@ Namespace Layouts
                 ' Bounds are seeded from the first node while both corners are still (0, 0), and
                 ' that node does not have to be complete.
                 If TopLeft.IsEmpty AndAlso BottomRight.IsEmpty Then
-                    BottomRight = Node.Position
+                    BottomRight = Node.Location
                     TopLeft = BottomRight
                 End If
 
-                If Node.Complete Then
+                If Node.Assigned Then
                     Dim b As Node = Node
                     ' Despite the names, TopLeft collects the largest X and Y and BottomRight the
                     ' smallest.
-                    If b.Position.X > TopLeft.X Then TopLeft.X = b.Position.X
-                    If b.Position.Y > TopLeft.Y Then TopLeft.Y = b.Position.Y
-                    If b.Position.X < BottomRight.X Then BottomRight.X = b.Position.X
-                    If b.Position.Y < BottomRight.Y Then BottomRight.Y = b.Position.Y
+                    If b.Location.X > TopLeft.X Then TopLeft.X = b.Location.X
+                    If b.Location.Y > TopLeft.Y Then TopLeft.Y = b.Location.Y
+                    If b.Location.X < BottomRight.X Then BottomRight.X = b.Location.X
+                    If b.Location.Y < BottomRight.Y Then BottomRight.Y = b.Location.Y
                 End If
             Loop
 
@@ -834,7 +834,7 @@ Namespace Layouts
             NodesEnumerator = _Nodes.GetEnumerator
             Do While NodesEnumerator.MoveNext
                 Node = CType(NodesEnumerator.Value, Node)
-                If Node.Complete Then
+                If Node.Assigned Then
 
                     NewLocation = New PointF
 
@@ -843,7 +843,7 @@ Namespace Layouts
                     NewLocation.X = Node.Location.X - BottomRight.X
                     NewLocation.Y = Node.Location.Y - BottomRight.Y
 
-                    Node.Position = NewLocation
+                    Node.Location = NewLocation
 
                 End If
             Loop
@@ -862,7 +862,7 @@ Namespace Layouts
             Do While ChildrenEnumerator.MoveNext
 
                 Child = CType(ChildrenEnumerator.Value, Node)
-                If Not Child.Complete AndAlso Child.Depth <= ParentDepth Then Count += 1
+                If Not Child.Assigned AndAlso Child.Depth <= ParentDepth Then Count += 1
 
             Loop
 
@@ -880,7 +880,7 @@ Namespace Layouts
             Do While ChildrenEnumerator.MoveNext
 
                 Child = CType(ChildrenEnumerator.Value, Node)
-                If Not Child.Complete AndAlso Child.Depth <= ParentDepth Then
+                If Not Child.Assigned AndAlso Child.Depth <= ParentDepth Then
                     If Result Is Nothing Then
                         Result = Child
                     Else
@@ -908,7 +908,7 @@ Namespace Layouts
             Do While NodesEnumerator.MoveNext
 
                 Node = CType(NodesEnumerator.Value, Node)
-                If Not Node.Complete Then
+                If Not Node.Assigned Then
 
                     If Parent Is Nothing Then
 
@@ -974,11 +974,11 @@ Namespace Layouts
             Do While NodesEnumerator.MoveNext
 
                 Node = CType(NodesEnumerator.Value, Node)
-                If Node.Complete AndAlso Not Node.Shape Is Nothing Then
+                If Node.Assigned AndAlso Not Node.Shape Is Nothing Then
                     Shape = Node.Shape
                     ' Positions are rounded to the nearest whole point before the offset is added,
                     ' and only complete nodes with a shape are written back.
-                    Location = Point.Round(Node.Position)
+                    Location = Point.Round(Node.Location)
                     Location.Offset(Offset.Width, Offset.Height)
                     Shape.Location = Location
                     Shape = Nothing
@@ -1022,8 +1022,8 @@ Namespace Layouts
             Do While NodesEnumerator.MoveNext
                 Node = CType((NodesEnumerator.Value), Node)
                 Node.Level = 0
-                Node.Complete = False
-                Node.Children = 0
+                Node.Assigned = False
+                Node.Traverse = 0
                 ClearChildren(Node)
             Loop
 
@@ -1038,8 +1038,8 @@ Namespace Layouts
             Do While ChildrenEnumerator.MoveNext
                 Child = CType(ChildrenEnumerator.Value, Node)
                 Child.Level = 0
-                Child.Complete = False
-                Child.Children = 0
+                Child.Assigned = False
+                Child.Traverse = 0
             Loop
 
         End Sub
@@ -1052,7 +1052,7 @@ Namespace Layouts
             NodesEnumerator = _Nodes.GetEnumerator
             Do While NodesEnumerator.MoveNext
                 Node = CType((NodesEnumerator.Value), Node)
-                Node.Complete = False
+                Node.Assigned = False
                 ResetChildrenAngles(Node)
             Loop
 
@@ -1066,7 +1066,7 @@ Namespace Layouts
             ChildrenEnumerator = Base.ChildNodes.GetEnumerator
             Do While ChildrenEnumerator.MoveNext
                 Child = CType(ChildrenEnumerator.Value, Node)
-                Child.Complete = False
+                Child.Assigned = False
                 ' Only nodes that appear as some node's child are reset to -1. A node with no
                 ' parent keeps its previous Angle.
                 Child.Angle = -1
@@ -1082,7 +1082,7 @@ Namespace Layouts
             NodesEnumerator = _Nodes.GetEnumerator
             Do While NodesEnumerator.MoveNext
                 Node = CType(NodesEnumerator.Value, Node)
-                Node.Complete = Value
+                Node.Assigned = Value
             Loop
 
         End Sub
@@ -1152,34 +1152,34 @@ Namespace Layouts
 
                     Case AlignModeEnum.AlignLeft
 
-                        Node.Position = New PointF((d.Location.X), Node.Shape.Location.Y)
+                        Node.Location = New PointF((d.Location.X), Node.Shape.Location.Y)
 
                     Case AlignModeEnum.AlignCentre
 
                         ' The other coordinate keeps the shape's current value. Example: a target
                         ' at X 100 with width 200 and a node of width 50 give 100 + 100 - 25 =
                         ' 175.
-                        Node.Position = New PointF((d.Location.X + Target.Rectangle.Width \ 2 - Node.Shape.Rectangle.Width \ 2), Node.Shape.Location.Y)
+                        Node.Location = New PointF((d.Location.X + Target.Rectangle.Width \ 2 - Node.Shape.Rectangle.Width \ 2), Node.Shape.Location.Y)
 
                     Case AlignModeEnum.AlignRight
 
-                        Node.Position = New PointF((d.Location.X + Target.Rectangle.Width - Node.Shape.Rectangle.Width), Node.Shape.Location.Y)
+                        Node.Location = New PointF((d.Location.X + Target.Rectangle.Width - Node.Shape.Rectangle.Width), Node.Shape.Location.Y)
 
                     Case AlignModeEnum.AlignTop
 
-                        Node.Position = New PointF(Node.Shape.Location.X, d.Location.Y)
+                        Node.Location = New PointF(Node.Shape.Location.X, d.Location.Y)
 
                     Case AlignModeEnum.AlignMiddle
 
-                        Node.Position = New PointF(Node.Shape.Location.X, d.Location.Y + Target.Rectangle.Height \ 2 - Node.Shape.Rectangle.Height \ 2)
+                        Node.Location = New PointF(Node.Shape.Location.X, d.Location.Y + Target.Rectangle.Height \ 2 - Node.Shape.Rectangle.Height \ 2)
 
                     Case AlignModeEnum.AlignBottom
 
-                        Node.Position = New PointF(Node.Shape.Location.X, d.Location.Y + Target.Rectangle.Height - Node.Shape.Rectangle.Height)
+                        Node.Location = New PointF(Node.Shape.Location.X, d.Location.Y + Target.Rectangle.Height - Node.Shape.Rectangle.Height)
 
                 End Select
 
-                Node.Complete = True
+                Node.Assigned = True
 
             Loop
 
@@ -1252,7 +1252,7 @@ Namespace Layouts
                         y += VerticalSpacing
                     End If
 
-                    Node.Position = New PointF(x, y)
+                    Node.Location = New PointF(x, y)
 
                     x = x + HorizontalSpacing
 
@@ -1260,7 +1260,7 @@ Namespace Layouts
 
                 ' Nodes without a shape are marked complete but are not moved, and ApplyLocations
                 ' skips them.
-                Node.Complete = True
+                Node.Assigned = True
 
             Loop
 

@@ -80,7 +80,7 @@ Public Class Nodes
         End Function
         
         ''' <summary>Adds a New node to the node collection.</summary>
-        <Description("Adds a new node to this collection.")>Public Overloads Function Add(ByVal key As Object, ByVal shape As Layouts.Shape) As Node
+        <Description("Adds a new node to this collection.")>Public Overloads Function Add(ByVal key As Object, ByVal shape As Shape) As Node
             
             Dim node As New Node(shape)
             node.Shape = shape
@@ -104,10 +104,10 @@ Public Class Nodes
         End Function
         
         ''' <summary>Replaces the contents of the node collection with nodes for a collection of shapes.</summary>
-        <Description("Creates a new nodes collection from an existing shapes collection.")>Public Overloads Sub Add(ByVal shapes As Layouts.Shapes)
+        <Description("Creates a new nodes collection from an existing shapes collection.")>Public Overloads Sub Add(ByVal shapes As Shapes)
             
             Dim e As DictionaryEntry
-            Dim shape as Layouts.Shape
+            Dim shape as Shape
             
             ' Existing nodes are discarded first. If a later Add throws, the collection keeps only
             ' the shapes added before the failure.
@@ -161,7 +161,7 @@ Public Class Nodes
         ''' </summary>
         Friend _key As Object
         Friend _parent As Node
-        Private mstrShape As Layouts.Shape
+        Private mstrShape As Shape
         ''' <summary>
         ''' Each node starts with its own empty child collection.
         ''' </summary>

@@ -34,6 +34,26 @@ Namespace Palettes
 
 #End Region
 
+#Region " Constructors "
+
+        ''' <summary>
+        ''' Creates the shape list, the palette renderer and the arrange timer before the designer
+        ''' settings are applied, since those settings render through them.
+        ''' </summary>
+        Public Sub New()
+            MyBase.New()
+
+            mobjShapes = New ArrayList
+            mobjRender = New Palettes.PaletteRender
+            Me.Render = mobjRender
+            mobjLayoutTimer = New System.Timers.Timer
+            mobjLayoutTimer.SynchronizingObject = Me
+
+            InitializeComponent()
+        End Sub
+
+#End Region
+
 #Region " Public Properties "
 
         <DescriptionAttribute("Determines whether items re automatically arranged when added to the palette.")> _
@@ -297,8 +317,8 @@ Namespace Palettes
 
         ''' <summary>
         ''' Lays the shapes out in a temporary Layout at the current width, then copies each node
-        ''' location to the shape at the same index in mobjShapes. This relies on Layout.Nodes
-        ''' enumerating in the same order as mobjShapes.
+        ''' location to the shape that node was made from. The grid follows the shape keys in
+        ''' sorted order.
         ''' </summary>
         Private Sub Arrange(ByVal SpacingWidth As Integer, ByVal SpacingHeight As Integer, ByVal PaddingWidth As Integer, ByVal PaddingHeight As Integer)
 
@@ -322,7 +342,7 @@ Namespace Palettes
             Dim intIndex As Integer
             For Each objEntry In objLayout.Nodes
                 objNode = CType(objEntry.Value, ERM.Layouts.Node)
-                objShape = CType(Me.mobjShapes(intIndex), Shape)
+                objShape = objNode.Shape
                 ' Point.Round turns the floating layout location into the nearest whole pixel.
                 objShape.Location = System.Drawing.Point.Round(objNode.Location)
                 intIndex += 1

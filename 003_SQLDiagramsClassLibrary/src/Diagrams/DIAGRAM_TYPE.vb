@@ -3,6 +3,7 @@ Namespace Diagrams
         RELATIONSHIPS = 1
         DATA_MODEL = 2
         STOREDPROCEDURE_FLOW = 3
+        ERM = RELATIONSHIPS
     End Enum
 #Region "IDiagramResolver"
     Public Interface IDiagramResolver
@@ -26,6 +27,15 @@ Namespace Diagrams
         Function CreateTagObjectFromXML(ByVal szTagType As String, _
             ByVal szXML As String, _
             ByVal objRootTreeNode As Infragistics.Win.UltraWinTree.UltraTreeNode) As IRelationshipsDiagramProvider
+
+    End Interface
+#End Region
+
+#Region "IDiagramProvider"
+    Public Interface IDiagramProvider
+
+        ReadOnly Property DatabaseName() As String
+        ReadOnly Property ServerName() As String
 
     End Interface
 #End Region

@@ -104,9 +104,9 @@ Namespace Diagrams
 		''' <summary>
 		''' Always DIAGRAM_DB. Assigning a value raises an error instead of being ignored.
 		''' </summary>
-		Public Property NodeType() As Integer
+		Public Property NodeType() As Integer Implements GUI.ITreeViewNodeContainable.NodeType
 			Get
-				Return GUI.TREEVIEW_NODE_TYPE.DIAGRAM_DB
+				Return GUI.TREEVIEW_NODE_TYPE.DIAGRAM
 			End Get
 
 			Set(ByVal Value As Integer)

@@ -1,9 +1,5 @@
 Namespace GUI
-    Public Interface IDocument
-
-#Region "Events"
-        Event ProgressChanged(ByVal btProgress As Byte)
-#End Region
+    Public Interface IMenuCommands
 
 #Region "Methods"
         Sub Print()
@@ -27,6 +23,17 @@ Namespace GUI
 #Region "Properties"
         ReadOnly Property IsPrintable() As Boolean
 #End Region
+
+    End Interface
+
+    Public Interface IDocument
+        Inherits IMenuCommands
+
+#Region "Events"
+        Event ProgressChanged(ByVal btProgress As Byte)
+#End Region
+
+        ReadOnly Property Diagram() As Diagrams.DiagramObject
 
     End Interface
 

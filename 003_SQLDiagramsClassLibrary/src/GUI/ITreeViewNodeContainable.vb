@@ -4,6 +4,9 @@ Namespace GUI
 #Region "ITreeException"
         '// TreeView_Populate()
         Sub TreeView_Populate(ByRef objNode As Infragistics.Win.UltraWinTree.UltraTreeNode)
+
+        '// NodeType
+        Property NodeType() As Integer
 #End Region
 
     End Interface

@@ -25,6 +25,7 @@ Namespace GUI
         RULE = 21
         DEFAULTS_GROUP = 22
         [DEFAULT] = 23
+        ID_SERVER_ELEMENT = DATABASE_GROUP
     End Enum
 #End Region
 End Namespace

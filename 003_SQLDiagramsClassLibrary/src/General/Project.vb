@@ -80,6 +80,7 @@ Namespace General
                     If rowServerGroup.Name = szServerGroupName Then
                         Exit For
                     End If
+                    rowServerGroup = Nothing
                 Next
 
                 If Not IsNothing(rowServerGroup) Then
@@ -101,10 +102,12 @@ Namespace General
                     If rowServerGroup.Name = szServerGroupName Then
                         Exit For
                     End If
+                    rowServerGroup = Nothing
                 Next
 
                 If Not IsNothing(rowServerGroup) Then
                     rowServerGroup.Delete()
+                    m_dsProject.AcceptChanges()
                 End If
             Catch
                 ErrorHandlerHelper.RaiseError(CLASS_NAME, "DeleteServersGroup", "")
@@ -126,6 +129,7 @@ Namespace General
                     If rowServerGroup.Name = szServerGroupName Then
                         Exit For
                     End If
+                    rowServerGroup = Nothing
                 Next
 
                 rowServer = m_dsProject.Server.AddServerRow(szName, enmType, rowServerGroup)
@@ -157,12 +161,14 @@ Namespace General
                     If rowServerGroup.Name = szServerGroupName Then
                         Exit For
                     End If
+                    rowServerGroup = Nothing
                 Next
 
                 For Each rowServer In rowServerGroup.GetServerRows
                     If rowServer.DisplayName = szServerName Then
                         Exit For
                     End If
+                    rowServer = Nothing
                 Next
 
                 If Not IsNothing(rowServer) Then
@@ -197,16 +203,19 @@ Namespace General
                     If rowServerGroup.Name = szServerGroupName Then
                         Exit For
                     End If
+                    rowServerGroup = Nothing
                 Next
 
                 For Each rowServer In rowServerGroup.GetServerRows
                     If rowServer.DisplayName = szServerName Then
                         Exit For
                     End If
+                    rowServer = Nothing
                 Next
 
                 If Not IsNothing(rowServer) Then
                     rowServer.Delete()
+                    m_dsProject.AcceptChanges()
                 End If
 
             Catch
@@ -231,12 +240,14 @@ Namespace General
                     If rowServerGroup.Name = szServerGroupName Then
                         Exit For
                     End If
+                    rowServerGroup = Nothing
                 Next
 
                 For Each rowServer In rowServerGroup.GetServerRows
                     If rowServer.DisplayName = szServerName Then
                         Exit For
                     End If
+                    rowServer = Nothing
                 Next
 
                 Dim rowExistingDiag As dsSQLDProject.DatabaseDiagramRow
@@ -256,6 +267,7 @@ Namespace General
 
                         ' remove the diagram so it can be added
                         rowExistingDiag.Delete()
+                        m_dsProject.AcceptChanges()
                     End If
                 Next
 
@@ -279,12 +291,14 @@ Namespace General
                     If rowServerGroup.Name = szServerGroupName Then
                         Exit For
                     End If
+                    rowServerGroup = Nothing
                 Next
 
                 For Each rowServer In rowServerGroup.GetServerRows
                     If rowServer.DisplayName = szServerName Then
                         Exit For
                     End If
+                    rowServer = Nothing
                 Next
 
                 Dim i As Integer
@@ -297,9 +311,11 @@ Namespace General
                     If rowExistingDiag.Database = szDiagramDatabase AndAlso rowExistingDiag.Name = szDiagramName Then
                         Exit For
                     End If
+                    rowExistingDiag = Nothing
                 Next
 
-                rowExistingDiag.Delete()
+                If Not IsNothing(rowExistingDiag) Then rowExistingDiag.Delete()
+                m_dsProject.AcceptChanges()
             Catch
                 ErrorHandlerHelper.RaiseError(CLASS_NAME, "DeleteDiagram", "")
             Finally
@@ -323,7 +339,7 @@ Namespace General
                 ' pass below calls it again to get the plain text back, so one call must undo the
                 ' other. Empty and null passwords are left as they are.
                 For Each rowSQL2k In DataSet.SQL2k
-                    If Not IsDBNull(rowSQL2k.Password) AndAlso rowSQL2k.Password <> "" Then
+                    If Not rowSQL2k.IsPasswordNull AndAlso rowSQL2k.Password <> "" Then
                         rowSQL2k.Password = m_objCryptography.EnDeCrypt(rowSQL2k.Password)
                     End If
 
@@ -334,7 +350,7 @@ Namespace General
 
                 'restore the plain passwords in memory
                 For Each rowSQL2k In DataSet.SQL2k
-                    If Not IsDBNull(rowSQL2k.Password) AndAlso rowSQL2k.Password <> "" Then
+                    If Not rowSQL2k.IsPasswordNull AndAlso rowSQL2k.Password <> "" Then
                         rowSQL2k.Password = m_objCryptography.EnDeCrypt(rowSQL2k.Password)
                     End If
                 Next
@@ -370,7 +386,7 @@ Namespace General
                 ' Passwords are decoded right after loading, so the rest of the class works with
                 ' plain text.
                 For Each rowSQL2k In DataSet.SQL2k
-                    If Not IsDBNull(rowSQL2k.Password) AndAlso rowSQL2k.Password <> "" Then
+                    If Not rowSQL2k.IsPasswordNull AndAlso rowSQL2k.Password <> "" Then
                         rowSQL2k.Password = m_objCryptography.EnDeCrypt(rowSQL2k.Password)
                     End If
 
@@ -385,7 +401,7 @@ Namespace General
         ''' <summary>
         ''' Always 1 for the project node; assigned values are discarded.
         ''' </summary>
-        Public Property NodeType() As Integer
+        Public Property NodeType() As Integer Implements GUI.ITreeViewNodeContainable.NodeType
             Get
                 NodeType = 1
             End Get

@@ -171,7 +171,7 @@ Namespace Database.Servers
                     For Each objNode In objTreeRootNode.Nodes
                         ' Every node's Tag must be a TreeViewNodeContainer. A Nothing Tag or
                         ' another type throws, which is reported.
-                        If CType(objNode.Tag, GUI.TreeViewNodeContainer).NodeType = GUI.TREEVIEW_NODE_TYPE.SERVER_DATABASE Then
+                        If Not IsNothing(objNode.Tag) AndAlso CType(objNode.Tag, GUI.TreeViewNodeContainer).NodeType = GUI.TREEVIEW_NODE_TYPE.SERVER_DATABASE Then
                             objServer = CType(CType(objNode.Tag, GUI.TreeViewNodeContainer).ContainedObject, Server)
 
                             '***************************************************************************************************

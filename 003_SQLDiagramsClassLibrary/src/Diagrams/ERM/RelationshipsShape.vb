@@ -100,7 +100,7 @@ Public Class RelationshipsShape
             MyBase.Tag = Value
 
             'only redraw when an actual object instance was set, not a type name
-            If MyBase.Tag.GetType.Name <> "String" Then
+            If Not IsNothing(MyBase.Tag) AndAlso MyBase.Tag.GetType.Name <> "String" Then
                 ' Reset clears the path, annotations and images, so assigning Tag again does not
                 ' stack a second set of rows.
                 Me.DrawShape(True)
@@ -162,6 +162,10 @@ Public Class RelationshipsShape
         USER_DATATYPE = 6
         USER_RULE = 7
         USER_DEFAULT = 8
+        ' Names the program (004) uses for the same shape types.
+        TABLE = USER_TABLE
+        VIEW = USER_VIEW
+        TRIGGER = USER_TRIGGER
     End Enum
 
     ''' <summary>
@@ -179,7 +183,7 @@ Public Class RelationshipsShape
     ''' Construct a new RelationhipsShape
     ''' </summary>
     Public Sub New(ByVal enmShapeType As RELATIONSHIPS_SHAPE_TYPE, ByVal szCaption As String, ByVal ProtoType As FlowShape)
-        MyBase.New(FlowShape.FlowShapeType.Task, ProtoType)
+        MyBase.New(FlowShape.FlowShapeType.Process, ProtoType)
 
         Try
             'Reset graphics path
@@ -275,7 +279,7 @@ Public Class RelationshipsShape
                         .ShowBackcolor = False
                         .ShowBorder = False
                         .BackColor = Me.BackColor
-                        .AutoScale = Annotation.AutoScaleEnum.AutoScaleSize
+                        .AutoScale = Annotation.AutoScaleEnum.Both
                     End With
                 End If
                 objAnnotation = Nothing
@@ -293,7 +297,7 @@ Public Class RelationshipsShape
                     .AllowEdit = False
                     .ShowBackcolor = False
                     .ShowBorder = False
-                    .AutoScale = Annotation.AutoScaleEnum.AutoScaleWidth
+                    .AutoScale = Annotation.AutoScaleEnum.Width
                     ' nHeight is the bottom of the last row added; each field row starts there.
                     nHeight = CInt(.Location.Y + .TextRectangle.Height)
                 End With
@@ -363,7 +367,7 @@ Public Class RelationshipsShape
                                     .BackColor = clrBackColor
                                     .ShowBackcolor = True
                                     .ShowBorder = True
-                                    .AutoScale = Annotation.AutoScaleEnum.AutoScaleWidth
+                                    .AutoScale = Annotation.AutoScaleEnum.Width
                                     nHeight = CInt(.Location.Y + .TextRectangle.Height)
                                 End With
                                 objAnnotation = Nothing
@@ -396,6 +400,8 @@ Public Class RelationshipsShape
                 ' plus all field rows.
                 rectAnnotation = New Rectangle(0, 0, Me.DEFAULT_SHAPE_WIDTH + nWidthInflated, nHeight)
                 Me.GraphicsPath.AddRectangle(rectAnnotation)
+                ' The rectangle is built at 0,0; Insert moves it onto the shape's location, as FlowShape does.
+                Me.Insert()
                 Me.BorderColor = Color.Black
             End If
 

@@ -85,7 +85,7 @@ Public Class ctlERMRelationshipsDiagram
             Dim objShape As RelationshipsShape
 
             ' Add the shape 
-            objFlowShape = New FlowShape(FlowShape.FlowShapeType.FLOW_NONE, New System.Drawing.Font("Tahoma", 8), 200, 100)
+            objFlowShape = New FlowShape(FlowShape.FlowShapeType.Custom, New System.Drawing.Font("Tahoma", 8), 200, 100)
             ' Every shape is built from a 200 by 100 FlowShape using Tahoma 8, then moved to
             ' objLocation.
             objShape = New RelationshipsShape(Type, szCaption, objFlowShape)

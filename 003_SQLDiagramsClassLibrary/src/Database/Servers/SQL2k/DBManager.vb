@@ -159,11 +159,17 @@ Public Class DBManager
         End Get
     End Property
 
-    Public Property NodeType() As Integer
+    Public Property NodeType() As Integer Implements ITreeViewNodeContainable.NodeType
         Get
         End Get
         Set(ByVal Value As Integer)
         End Set
+    End Property
+
+    Public Overrides ReadOnly Property ServerType() As SERVER_TYPE
+        Get
+            Return SERVER_TYPE.SQL2k
+        End Get
     End Property
 #End Region
 
@@ -191,12 +197,12 @@ Public Class DBManager
                         ' An empty login selects integrated security; the stored password is then
                         ' not used.
                         .LoginSecure = True
-                        .Connect(szDatabaseServer)
+                        .Connect(ServerName)
                     Else
                         ' The login and password given to the constructor or the properties are
                         ' passed here unchanged.
                         .LoginSecure = False
-                        .Connect(szDatabaseServer, m_szDBLogin, m_szDBPassword)
+                        .Connect(ServerName, m_szDBLogin, m_szDBPassword)
                     End If
                 End With
 
@@ -776,14 +782,14 @@ Public Class DBManager
                                                             "	st.name As ObjectName, " & _
                                                             "	user_name(st.uid) As ObjectOwner " & _
                                                             " FROM dbo.sysobjects so " & _
-                                                            " LEFT JOIN dbo.systypes st on st.tdefault = so.id " & _
+                                                            " INNER JOIN dbo.systypes st on st.tdefault = so.id " & _
                                                             " where OBJECTPROPERTY(so.id, N'IsDefault') = 1 " & _
                                                             " and so.name = '" & Replace(szName, "'", "''") & "' and USER_NAME(so.uid) = '" & Replace(szOwner, "'", "''") & "'" & _
                                                             " INSERT INTO @tmpTable" & _
                                                             " SELECT power(2, o.sysstat & 0x0f) As ObjectType, " & _
                                                             " object_name(c.id), user_name(o.uid) " & _
                                                             " from dbo.sysobjects o, dbo.syscolumns c " & _
-                                                            " INNER JOIN dbo.sysobjects so ON c.domain = so.id and so.name = '" & Replace(szName, "'", "''") & "' and USER_NAME(so.uid) = '" & Replace(szOwner, "'", "''") & "'" & _
+                                                            " INNER JOIN dbo.sysobjects so ON c.cdefault = so.id and so.name = '" & Replace(szName, "'", "''") & "' and USER_NAME(so.uid) = '" & Replace(szOwner, "'", "''") & "'" & _
                                                             " where o.id = c.id and " & _
                                                             " OBJECTPROPERTY(o.id, N'IsUserTable') = 1" & _
                                                             " SELECT * FROM @tmpTable")
@@ -962,7 +968,7 @@ Public Class DBManager
     Public Sub New(ByVal szDBServer As String, Optional ByVal szLogin As String = "", Optional ByVal szPassword As String = "")
         Try
             '   class constructor code
-            szDatabaseServer = szDBServer
+            ServerName = szDBServer
             m_szDBLogin = szLogin
             m_szDBPassword = szPassword
         Catch objException As Exception
@@ -1056,7 +1062,7 @@ Public Class DBManager
                             Else
                                 enmRelationshipType = Diagrams.ERM.RelationshipsLine.RELATIONSHIP_TYPE.DEPENDS
                             End If
-                        Case SQLDMO_OBJECT_TYPE_CORRECTED.SQLDMOObj_UserDefinedDatatype
+                        Case Else
                             enmRelationshipType = Diagrams.ERM.RelationshipsLine.RELATIONSHIP_TYPE.DEPENDS
                     End Select
                 Case SQLDMO_OBJECT_TYPE.SQLDMOObj_View
@@ -1090,7 +1096,7 @@ Public Class DBManager
                     Select Case enmObjectBSQLDMOType
                         ' Here the trigger is A and the table is B, so the parent lookup uses A's
                         ' name and B is compared against the result.
-                        Case SQLDMO_OBJECT_TYPE.SQLDMOObj_UserTable, SQLDMO_OBJECT_TYPE.SQLDMOObj_SystemTable
+                        Case SQLDMO_OBJECT_TYPE.SQLDMOObj_UserTable, SQLDMO_OBJECT_TYPE.SQLDMOObj_SystemTable, SQLDMO_OBJECT_TYPE.SQLDMOObj_View
                             objDBManager.Trigger_GetParentNameAndOwner(szObjectA_Name, szObjectA_Owner, szTriggerParentName, szTriggerParentOwner)
                             If (szObjectB_Name = szTriggerParentName) AndAlso (szObjectB_Owner = szTriggerParentOwner) Then
                                 enmRelationshipType = Diagrams.ERM.RelationshipsLine.RELATIONSHIP_TYPE.FIRES

@@ -22,6 +22,15 @@ Public Enum TREEVIEW_NODE_TYPE
     FOLDER_RULES = 17
     [DEFAULT] = 18
     FOLDER_DEFAULTS = 19
+    ' Names the program (004) uses for object nodes; extended properties get no node of their own.
+    OBJECT_TABLE = TABLE
+    OBJECT_VIEW = VIEW
+    OBJECT_STOREDPROCEDURE = STORED_PROCEDURE
+    OBJECT_FUNCTION = [FUNCTION]
+    OBJECT_TABLE_FUNCTION = [FUNCTION]
+    OBJECT_SCALAR_FUNCTION = [FUNCTION]
+    OBJECT_TRIGGER = TRIGGER
+    OBJECT_EXTENDED_PROPERTY = 20
 End Enum
 #End Region
 

@@ -131,7 +131,7 @@ Public Class ctlServerRegistration_SQL2k
             With CType(objServer, DBManager)
                 txtUsername.Text = .Login
                 txtPassword.Text = .Password
-                cbServerName.Text = .Name
+                cbServerName.Text = .ServerName
                 ' An empty login is taken to mean Windows authentication.
                 If txtUsername.Text = "" Then
                     rbAuthenticationMethod_Windows.Checked = True
@@ -191,7 +191,7 @@ Public Class ctlServerRegistration_SQL2k
             ' Nothing is saved if Populate was never called.
             If Not IsNothing(m_objServer) Then
                 With CType(m_objServer, DBManager)
-                    .Name = cbServerName.Text
+                    .ServerName = cbServerName.Text
                     .Login = txtUsername.Text
                     .Password = txtPassword.Text
                 End With

@@ -14,7 +14,7 @@ Namespace Database.Servers.SQL2k.Objects
 #End Region
 
 #Region "ITreeViewNode"
-        Public Property NodeType() As Integer
+        Public Property NodeType() As Integer Implements ITreeViewNodeContainable.NodeType
             Get
                 NodeType = TREEVIEW_NODE_TYPE.DATATYPE
             End Get
@@ -109,7 +109,7 @@ Namespace Database.Servers.SQL2k.Objects
                             DBManager.MapSQLDMOObjectTypeToRelationshipTypes(SQLDMO.SQLDMO_OBJECT_TYPE.SQLDMOObj_UserDefinedDatatype, CType(.GetColumnBigInt(nRow, 1), Int32), Me.Name, Me.Owner, .GetColumnString(nRow, 2), .GetColumnString(nRow, 3), DBManager, enmRelationshipType, enmStereotype)
                             '// Add a new dependency to the datasource
                             r = objRelationshipDatasource.Relationship.AddRelationshipRow("", enmRelationshipType, enmStereotype, _
-                                    AssociationInfo.MINMAX_TYPE.UNAPPLICABLE, AssociationInfo.MINMAX_TYPE.ONE)
+                                    dsRelationshipsResultset.RELATIONSHIP_DIRECTION_TYPES.RELATIONSHIP_DIRECTION_TO_OBJECT_B, dsRelationshipsResultset.RELATIONSHIP_MULTIPLICITY_TYPES.RELATIONSHIP_MULTIPLICITY_ONE_TO_ONE)
                             '// Add Object A
                             objRelationshipDatasource.ObjectA.AddObjectARow(Me.Name, Me.Owner, 6, DBManager.ServerName, DBManager.ServerType, DBManager.DatabaseName, r)
                             '// Add Object B
@@ -127,7 +127,7 @@ Namespace Database.Servers.SQL2k.Objects
                             DBManager.MapSQLDMOObjectTypeToRelationshipTypes(CType(.GetColumnBigInt(nRow, 1), Int32), SQLDMO.SQLDMO_OBJECT_TYPE.SQLDMOObj_UserDefinedDatatype, .GetColumnString(nRow, 2), _
                                 .GetColumnString(nRow, 3), Me.Name, Me.Owner, DBManager, enmRelationshipType, enmStereotype)
                             '// Add a new dependency to the datasource
-                            r = objRelationshipDatasource.Relationship.AddRelationshipRow("", enmRelationshipType, enmStereotype, AssociationInfo.MINMAX_TYPE.MANY, AssociationInfo.MINMAX_TYPE.ONE)
+                            r = objRelationshipDatasource.Relationship.AddRelationshipRow("", enmRelationshipType, enmStereotype, dsRelationshipsResultset.RELATIONSHIP_DIRECTION_TYPES.RELATIONSHIP_DIRECTION_FROM_OBJECT_B, dsRelationshipsResultset.RELATIONSHIP_MULTIPLICITY_TYPES.RELATIONSHIP_MULTIPLICITY_ONE_TO_ONE)
                             '// Add Object A
                             objRelationshipDatasource.ObjectA.AddObjectARow(Me.Name, Me.Owner, 6, DBManager.ServerName, DBManager.ServerType, DBManager.DatabaseName, r)
                             '// Add Object B
@@ -161,7 +161,7 @@ Namespace Database.Servers.SQL2k.Objects
             Dim objXML As New Xml.XmlDocument
             Dim objElement As Xml.XmlElement
             Try
-                objElement = objXML.CreateElement("UserDefinedDataType")
+                objElement = objXML.CreateElement("DataType")
                 objElement.SetAttribute("Name", Me.Name)
                 objElement.SetAttribute("Owner", Me.Owner)
                 objElement.SetAttribute("ServerType", CType(DBManager.ServerType, String))

@@ -9,7 +9,7 @@ Namespace Database.Servers.SQL2k.Objects
         Private Const CLASS_NAME As String = "SQL2k.Objects.Database"
 
 #Region "ITreeViewNode"
-        Public Property NodeType() As Integer
+        Public Property NodeType() As Integer Implements ITreeViewNodeContainable.NodeType
             Get
                 NodeType = TREEVIEW_NODE_TYPE.DATABASE
             End Get

@@ -93,9 +93,9 @@ Namespace Database.Servers.SQL2k.Objects
 		''' <summary>
 		''' Always DBOBJECT_DEFAULT; any value assigned is ignored.
 		''' </summary>
-		Public Property NodeType() As Integer
+		Public Property NodeType() As Integer Implements GUI.ITreeViewNodeContainable.NodeType
 			Get
-				Return GUI.TREEVIEW_NODE_TYPE.DBOBJECT_DEFAULT
+				Return TREEVIEW_NODE_TYPE.DEFAULT
 			End Get
 
 			Set(ByVal Value As Integer)
@@ -114,13 +114,13 @@ Namespace Database.Servers.SQL2k.Objects
 
 #Region "Connection properties"
 
-		Public ReadOnly Property DatabaseName() As String
+		Public ReadOnly Property DatabaseName() As String Implements Diagrams.IDiagramProvider.DatabaseName
 			Get
 				Return Me.DBManager.DatabaseName
 			End Get
 		End Property
 
-		Public ReadOnly Property ServerName() As String
+		Public ReadOnly Property ServerName() As String Implements Diagrams.IDiagramProvider.ServerName
 			Get
 				Return Me.DBManager.ServerName()
 			End Get
@@ -195,8 +195,8 @@ Namespace Database.Servers.SQL2k.Objects
 							objRelationshipRow = objRelationships.Relationship.AddRelationshipRow("", _
 																											  enmRelationshipType, _
 																										  enmStereotype, _
-																										  CInt(Diagrams.ERM.RelationshipsLine.RELATIONSHIP_NOTATION.CROWSFOOT_NOTATION), _
-																										  CInt(Diagrams.ERM.RelationshipsLine.RELATIONSHIP_FORMAT.AssociationDependency))
+																										  CInt(dsRelationshipsResultset.RELATIONSHIP_DIRECTION_TYPES.RELATIONSHIP_DIRECTION_FROM_OBJECT_B), _
+																										  CInt(dsRelationshipsResultset.RELATIONSHIP_MULTIPLICITY_TYPES.RELATIONSHIP_MULTIPLICITY_ONE_TO_ONE))
 							'Add row to Table - ObjectA parameter (this)
 							objRelationships.ObjectA.AddObjectARow(Me.Name, _
 																		   Me.Owner, _

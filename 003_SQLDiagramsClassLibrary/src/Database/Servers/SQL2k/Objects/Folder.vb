@@ -26,7 +26,7 @@ Namespace Database.Servers.SQL2k.Objects
         ''' Exposed as Integer, stored as TREEVIEW_NODE_TYPE. The Select Case in TreeView_Populate
         ''' compares against these enum values, so a value outside them makes the fill do nothing.
         ''' </summary>
-        Public Property NodeType() As Integer
+        Public Property NodeType() As Integer Implements SQLDiagrams_Class_Library.GUI.ITreeViewNodeContainable.NodeType
             Get
                 Return CInt(m_enmNodeType)
             End Get
@@ -135,7 +135,7 @@ Namespace Database.Servers.SQL2k.Objects
 
                     Select Case NodeType
 
-                        Case TREEVIEW_NODE_TYPE.FOLDER_DATABASE
+                        Case TREEVIEW_NODE_TYPE.FOLDER_DATABASES
 
                             objDatabases = Me.DBManager.GetDatabasesList(True)
                             If IsNothing(objDatabases) = False Then
@@ -145,7 +145,7 @@ Namespace Database.Servers.SQL2k.Objects
                                     ' DatabaseName and Server of this folder's DBManager. The
                                     ' removal pass has to build the same key to recognise the
                                     ' node.
-                                    szNodeKey = CreateNodeKey(objDatabase.Name, objDatabase.Owner, Me.DBManager.DatabaseName, Me.DBManager.Server)
+                                    szNodeKey = CreateNodeKey(objDatabase.Name, objDatabase.Owner, Me.DBManager.DatabaseName, Me.DBManager.ServerName)
 
                                     ' Adds the database in full mode, or in refresh mode when its
                                     ' key is not already present. In refresh mode, databases
@@ -153,14 +153,14 @@ Namespace Database.Servers.SQL2k.Objects
                                     ' and any expanded children.
                                     If blnPopulateAllFoldersChildren = True OrElse (blnPopulateAllFoldersChildren = False AndAlso objRootNode.Nodes.Exists(szNodeKey) = False) Then
 
-                                        objDBManager2 = New DBManager(Me.DBManager.Server, Me.DBManager.Login, Me.DBManager.Password)
+                                        objDBManager2 = New DBManager(Me.DBManager.ServerName, Me.DBManager.Login, Me.DBManager.Password)
                                         objDBManager2.ConnectToDatabaseByName(objDatabase.Name.ToString)
 
                                         ' Each database node gets its own DBManager connected to
                                         ' that database. All the folder objects created under it
                                         ' share this instance, so their later fills query that
                                         ' database and not the server-level one.
-                                        objDBManager = New DBManager(Me.DBManager.Server, Me.DBManager.Login, Me.DBManager.Password)
+                                        objDBManager = New DBManager(Me.DBManager.ServerName, Me.DBManager.Login, Me.DBManager.Password)
                                         objDBManager.ConnectToDatabaseByName(objDatabase.Name.ToString)
 
                                         ' The database node's own container holds the per-database
@@ -400,7 +400,7 @@ Namespace Database.Servers.SQL2k.Objects
                                 If blnPopulateAllFoldersChildren = False Then
                                     For Each objNode In objRootNode.Nodes
                                         For Each objDatabase In objDatabases
-                                            szNodeKey = CreateNodeKey(objDatabase.Name, objDatabase.Owner, Me.DBManager.DatabaseName, Me.DBManager.Server)
+                                            szNodeKey = CreateNodeKey(objDatabase.Name, objDatabase.Owner, Me.DBManager.DatabaseName, Me.DBManager.ServerName)
                                             If szNodeKey = objNode.Key Then
                                                 GoTo SKIP_NODE_DATABASE_NODE
                                             End If
@@ -433,7 +433,7 @@ SKIP_NODE_DATABASE_NODE:
                                     ' never match anything.
                                     If objTable.SystemObject = False Then
 
-                                        szNodeKey = CreateNodeKey(objTable.Name, objTable.Owner, Me.DBManager.DatabaseName, Me.DBManager.Server)
+                                        szNodeKey = CreateNodeKey(objTable.Name, objTable.Owner, Me.DBManager.DatabaseName, Me.DBManager.ServerName)
 
                                         ' Only a key not yet in the tree gets a new node. This
                                         ' stops a refresh from adding a duplicate of an existing
@@ -503,7 +503,7 @@ SKIP_NODE_DATABASE_NODE:
                                 If blnPopulateAllFoldersChildren = False Then
                                     For Each objNode In objRootNode.Nodes
                                         For Each objTable In objTables
-                                            szNodeKey = CreateNodeKey(objTable.Name, objTable.Owner, Me.DBManager.DatabaseName, Me.DBManager.Server)
+                                            szNodeKey = CreateNodeKey(objTable.Name, objTable.Owner, Me.DBManager.DatabaseName, Me.DBManager.ServerName)
                                             If szNodeKey = objNode.Key Then
                                                 ' Jumps past the Remove call to the end of the outer
                                                 ' loop body, which keeps the node.
@@ -530,7 +530,7 @@ SKIP_TABLE_NODE:
 
                                     If objView.SystemObject = False Then
 
-                                        szNodeKey = CreateNodeKey(objView.Name, objView.Owner, Me.DBManager.DatabaseName, Me.DBManager.Server)
+                                        szNodeKey = CreateNodeKey(objView.Name, objView.Owner, Me.DBManager.DatabaseName, Me.DBManager.ServerName)
 
                                         If blnPopulateAllFoldersChildren = True OrElse (blnPopulateAllFoldersChildren = False AndAlso objRootNode.Nodes.Exists(szNodeKey) = False) Then
 
@@ -581,7 +581,7 @@ SKIP_TABLE_NODE:
                                 If blnPopulateAllFoldersChildren = False Then
                                     For Each objNode In objRootNode.Nodes
                                         For Each objView In objViews
-                                            szNodeKey = CreateNodeKey(objView.Name, objView.Owner, Me.DBManager.DatabaseName, Me.DBManager.Server)
+                                            szNodeKey = CreateNodeKey(objView.Name, objView.Owner, Me.DBManager.DatabaseName, Me.DBManager.ServerName)
                                             If szNodeKey = objNode.Key Then
                                                 GoTo SKIP_VIEW_NODE
                                             End If
@@ -603,7 +603,7 @@ SKIP_VIEW_NODE:
                                 For Each objStoredProcedure In objStoredProcedures
                                     If objStoredProcedure.SystemObject = False Then
 
-                                        szNodeKey = CreateNodeKey(objStoredProcedure.Name, objStoredProcedure.Owner, Me.DBManager.DatabaseName, Me.DBManager.Server)
+                                        szNodeKey = CreateNodeKey(objStoredProcedure.Name, objStoredProcedure.Owner, Me.DBManager.DatabaseName, Me.DBManager.ServerName)
 
                                         If blnPopulateAllFoldersChildren = True OrElse (blnPopulateAllFoldersChildren = False AndAlso objRootNode.Nodes.Exists(szNodeKey) = False) Then
 
@@ -652,7 +652,7 @@ SKIP_VIEW_NODE:
                                 If blnPopulateAllFoldersChildren = False Then
                                     For Each objNode In objRootNode.Nodes
                                         For Each objStoredProcedure In objStoredProcedures
-                                            szNodeKey = CreateNodeKey(objStoredProcedure.Name, objStoredProcedure.Owner, Me.DBManager.DatabaseName, Me.DBManager.Server)
+                                            szNodeKey = CreateNodeKey(objStoredProcedure.Name, objStoredProcedure.Owner, Me.DBManager.DatabaseName, Me.DBManager.ServerName)
                                             If szNodeKey = objNode.Key Then
                                                 GoTo SKIP_SP_NODE
                                             End If
@@ -684,7 +684,7 @@ SKIP_SP_NODE:
 
                                     ' The key and display text use column 1 as the name and column
                                     ' 3 as the owner. The removal pass reads the same two columns.
-                                    szNodeKey = CreateNodeKey(objTriggers.GetColumnString(iCounter, 1), objTriggers.GetColumnString(iCounter, 3), Me.DBManager.DatabaseName, Me.DBManager.Server)
+                                    szNodeKey = CreateNodeKey(objTriggers.GetColumnString(iCounter, 1), objTriggers.GetColumnString(iCounter, 3), Me.DBManager.DatabaseName, Me.DBManager.ServerName)
 
                                     If blnPopulateAllFoldersChildren = True OrElse (blnPopulateAllFoldersChildren = False AndAlso objRootNode.Nodes.Exists(szNodeKey) = False) Then
 
@@ -728,7 +728,7 @@ SKIP_SP_NODE:
                                         ' intRowCount is reused from above. The row count is read
                                         ' once per call.
                                         For iCounter = 1 To intRowCount
-                                            szNodeKey = CreateNodeKey(objTriggers.GetColumnString(iCounter, 1), objTriggers.GetColumnString(iCounter, 3), Me.DBManager.DatabaseName, Me.DBManager.Server)
+                                            szNodeKey = CreateNodeKey(objTriggers.GetColumnString(iCounter, 1), objTriggers.GetColumnString(iCounter, 3), Me.DBManager.DatabaseName, Me.DBManager.ServerName)
                                             If szNodeKey = objNode.Key Then
                                                 GoTo SKIP_TRIGGER_NODE
                                             End If
@@ -754,7 +754,7 @@ SKIP_TRIGGER_NODE:
                                 For Each objFunction In objFunctions
                                     If objFunction.SystemObject = False Then
 
-                                        szNodeKey = CreateNodeKey(objFunction.Name, objFunction.Owner, Me.DBManager.DatabaseName, Me.DBManager.Server)
+                                        szNodeKey = CreateNodeKey(objFunction.Name, objFunction.Owner, Me.DBManager.DatabaseName, Me.DBManager.ServerName)
 
                                         If blnPopulateAllFoldersChildren = True OrElse (blnPopulateAllFoldersChildren = False AndAlso objRootNode.Nodes.Exists(szNodeKey) = False) Then
 
@@ -801,7 +801,7 @@ SKIP_TRIGGER_NODE:
                                 If blnPopulateAllFoldersChildren = False Then
                                     For Each objNode In objRootNode.Nodes
                                         For Each objFunction In objFunctions
-                                            szNodeKey = CreateNodeKey(objFunction.Name, objFunction.Owner, Me.DBManager.DatabaseName, Me.DBManager.Server)
+                                            szNodeKey = CreateNodeKey(objFunction.Name, objFunction.Owner, Me.DBManager.DatabaseName, Me.DBManager.ServerName)
                                             If szNodeKey = objNode.Key Then
                                                 GoTo SKIP_FUNCTION_NODE
                                             End If
@@ -826,7 +826,7 @@ SKIP_FUNCTION_NODE:
 
                                 For Each objDataType In objDataTypes
 
-                                    szNodeKey = CreateNodeKey(objDataType.Name, objDataType.Owner, Me.DBManager.DatabaseName, Me.DBManager.Server)
+                                    szNodeKey = CreateNodeKey(objDataType.Name, objDataType.Owner, Me.DBManager.DatabaseName, Me.DBManager.ServerName)
 
                                     If blnPopulateAllFoldersChildren = True OrElse (blnPopulateAllFoldersChildren = False AndAlso objRootNode.Nodes.Exists(szNodeKey) = False) Then
 
@@ -874,7 +874,7 @@ SKIP_FUNCTION_NODE:
                                 If blnPopulateAllFoldersChildren = False Then
                                     For Each objNode In objRootNode.Nodes
                                         For Each objDataType In objDataTypes
-                                            szNodeKey = CreateNodeKey(objDataType.Name, objDataType.Owner, Me.DBManager.DatabaseName, Me.DBManager.Server)
+                                            szNodeKey = CreateNodeKey(objDataType.Name, objDataType.Owner, Me.DBManager.DatabaseName, Me.DBManager.ServerName)
                                             If szNodeKey = objNode.Key Then
                                                 GoTo SKIP_DT_NODE
                                             End If
@@ -896,7 +896,7 @@ SKIP_DT_NODE:
 
                                 For Each objRule In objRules
 
-                                    szNodeKey = CreateNodeKey(objRule.Name, objRule.Owner, Me.DBManager.DatabaseName, Me.DBManager.Server)
+                                    szNodeKey = CreateNodeKey(objRule.Name, objRule.Owner, Me.DBManager.DatabaseName, Me.DBManager.ServerName)
 
                                     If blnPopulateAllFoldersChildren = True OrElse (blnPopulateAllFoldersChildren = False AndAlso objRootNode.Nodes.Exists(szNodeKey) = False) Then
 
@@ -944,7 +944,7 @@ SKIP_DT_NODE:
                                 If blnPopulateAllFoldersChildren = False Then
                                     For Each objNode In objRootNode.Nodes
                                         For Each objRule In objRules
-                                            szNodeKey = CreateNodeKey(objRule.Name, objRule.Owner, Me.DBManager.DatabaseName, Me.DBManager.Server)
+                                            szNodeKey = CreateNodeKey(objRule.Name, objRule.Owner, Me.DBManager.DatabaseName, Me.DBManager.ServerName)
                                             If szNodeKey = objNode.Key Then
                                                 GoTo SKIP_RULE_NODE
                                             End If
@@ -965,7 +965,7 @@ SKIP_RULE_NODE:
 
                                 For Each objDefault In objDefaults
 
-                                    szNodeKey = CreateNodeKey(objDefault.Name, objDefault.Owner, Me.DBManager.DatabaseName, Me.DBManager.Server)
+                                    szNodeKey = CreateNodeKey(objDefault.Name, objDefault.Owner, Me.DBManager.DatabaseName, Me.DBManager.ServerName)
 
                                     If blnPopulateAllFoldersChildren = True OrElse (blnPopulateAllFoldersChildren = False AndAlso objRootNode.Nodes.Exists(szNodeKey) = False) Then
 
@@ -1013,7 +1013,7 @@ SKIP_RULE_NODE:
                                 If blnPopulateAllFoldersChildren = False Then
                                     For Each objNode In objRootNode.Nodes
                                         For Each objDefault In objDefaults
-                                            szNodeKey = CreateNodeKey(objDefault.Name, objDefault.Owner, Me.DBManager.DatabaseName, Me.DBManager.Server)
+                                            szNodeKey = CreateNodeKey(objDefault.Name, objDefault.Owner, Me.DBManager.DatabaseName, Me.DBManager.ServerName)
                                             If szNodeKey = objNode.Key Then
                                                 GoTo SKIP_DEFAULT_NODE
                                             End If
@@ -1040,11 +1040,11 @@ SKIP_DEFAULT_NODE:
                                 For Each objDiagramRow In objDiagramDataSet.DataSet.DatabaseDiagram
                                     ' Only diagram rows whose server display name and database
                                     ' match this folder's DBManager are shown under this database.
-                                    If Me.DBManager.Server = objDiagramRow.ServerRow.DisplayName Then
+                                    If Me.DBManager.ServerName = objDiagramRow.ServerRow.DisplayName Then
                                         If Me.DBManager.DatabaseName = objDiagramRow.Database Then
 
                                             'Diagrams dont have schemas
-                                            szNodeKey = CreateNodeKey(objDiagramRow.Name, "", Me.DBManager.DatabaseName, Me.DBManager.Server)
+                                            szNodeKey = CreateNodeKey(objDiagramRow.Name, "", Me.DBManager.DatabaseName, Me.DBManager.ServerName)
 
                                             If blnPopulateAllFoldersChildren = True OrElse (blnPopulateAllFoldersChildren = False AndAlso objRootNode.Nodes.Exists(szNodeKey) = False) Then
 
@@ -1100,7 +1100,7 @@ SKIP_DEFAULT_NODE:
                                     For Each objNode In objRootNode.Nodes
                                         For Each objDiagramRow In objDiagramDataSet.DataSet.DatabaseDiagram
                                             objDiagramDBManager = Me.DBManager
-                                            szNodeKey = CreateNodeKey(objDiagramRow.Name, "", objDiagramDBManager.DatabaseName, objDiagramDBManager.Server)
+                                            szNodeKey = CreateNodeKey(objDiagramRow.Name, "", objDiagramDBManager.DatabaseName, objDiagramDBManager.ServerName)
                                             objDiagramDBManager = Nothing
                                             If szNodeKey = objNode.Key Then
                                                 GoTo SKIP_DIAGRAM_NODE

@@ -19,7 +19,7 @@ Namespace Database.Servers.SQL2k.Objects
 
         Private Const CLASS_NAME As String = "SQL2k.Objects.Function"
 
-        Public Property NodeType() As Integer
+        Public Property NodeType() As Integer Implements SQLDiagrams_Class_Library.GUI.ITreeViewNodeContainable.NodeType
             Get
                 ' The node type is fixed, and the setter discards any assigned value.
                 Return 13
@@ -105,14 +105,14 @@ Namespace Database.Servers.SQL2k.Objects
 
         End Sub
 
-        Public ReadOnly Property DatabaseName() As String
+        Public ReadOnly Property DatabaseName() As String Implements IDiagramProvider.DatabaseName
             Get
                 Return Me.DBManager.DatabaseName
 
             End Get
         End Property
 
-        Public ReadOnly Property ServerName() As String
+        Public ReadOnly Property ServerName() As String Implements IDiagramProvider.ServerName
             Get
                 Return Me.DBManager.ServerName
             End Get
@@ -121,7 +121,7 @@ Namespace Database.Servers.SQL2k.Objects
         Public Function GetSQLScript() As String Implements IRelationshipsDiagramProvider.GetSQLScript
             Try
 
-                Return Me.DBManager.GetObjectTSQLScript(Me.Name, Me.Owner, Database.Servers.SQL2k.DBManager.DBOBJECT_TYPE.DBOBJECT_FUNCTION, True, True, SQLDMO.SQLDMO_SCRIPT_TYPE.SQLDMOScript_None)
+                Return Me.DBManager.GetObjectTSQLScript(Me.Name, Me.Owner, SQLDiagrams_Class_Library.Database.Servers.SQL2k.DBManager.DBOBJECT_TYPE.DBOBJECT_FUNCTION, True, True, SQLDMO.SQLDMO_SCRIPT_TYPE.SQLDMOScript_None)
             Catch
                 ErrorHandlerHelper.RaiseError(Me.Name, "GetSQLScript", "")
             End Try

@@ -290,7 +290,7 @@ Namespace Database.Servers.SQL2k.Objects
         ''' <summary>
         ''' Always 11 for a stored procedure; values assigned to this property are ignored.
         ''' </summary>
-        Public Overloads Property NodeType() As Integer
+        Public Overloads Property NodeType() As Integer Implements SQLDiagrams_Class_Library.GUI.ITreeViewNodeContainable.NodeType
             Get
                 Return 11
             End Get
@@ -555,7 +555,7 @@ Namespace Database.Servers.SQL2k.Objects
         ''' <summary>
         ''' Always 16 for a rule; values assigned to this property are ignored.
         ''' </summary>
-        Public Overloads Property NodeType() As Integer
+        Public Overloads Property NodeType() As Integer Implements SQLDiagrams_Class_Library.GUI.ITreeViewNodeContainable.NodeType
             Get
                 Return 16
             End Get

@@ -36,7 +36,7 @@ Namespace Database.Servers.SQL2k.Objects
     '   NodeType Property
     '       
     ' ===================================================================
-    Public Property NodeType() As Integer
+    Public Property NodeType() As Integer Implements ITreeViewNodeContainable.NodeType
       Get
         ' The node type is fixed, and the setter ignores whatever is assigned.
         Return 8
@@ -129,7 +129,7 @@ Namespace Database.Servers.SQL2k.Objects
     '   DatabaseName()
     '       name of the database holding this table
     ' ===================================================================
-    Public ReadOnly Property DatabaseName() As String
+    Public ReadOnly Property DatabaseName() As String Implements IDiagramProvider.DatabaseName
       Get
         Return MyBase.DBManager.DatabaseName
       End Get
@@ -138,7 +138,7 @@ Namespace Database.Servers.SQL2k.Objects
     '   ServerName()
     '       name of the server holding this table
     ' ===================================================================
-    Public ReadOnly Property ServerName() As String
+    Public ReadOnly Property ServerName() As String Implements IDiagramProvider.ServerName
       Get
         Return MyBase.DBManager.ServerName
       End Get
@@ -319,7 +319,9 @@ Namespace Database.Servers.SQL2k.Objects
               ' *******************************************************************
               ' Test if this constraint is enforced
               ' *******************************************************************
-              objExtendedConstraintInfo = MyBase.DBManager.Constraint_GetExtendedInformation(.GetColumnString(intRow, 1), "", _
+              szObjectName = .GetColumnString(intRow, 1)
+              intEndOfSchemaPosition = szObjectName.IndexOf(".")
+              objExtendedConstraintInfo = MyBase.DBManager.Constraint_GetExtendedInformation(szObjectName.Substring(intEndOfSchemaPosition + 2, szObjectName.Length - intEndOfSchemaPosition - 3), szObjectName.Substring(1, intEndOfSchemaPosition - 2), _
                                                                                              .GetColumnString(intRow, 2))
 
               ' Unlike this table's own keys, a referencing key is also drawn as enforced when no

@@ -25,9 +25,9 @@ Namespace Database.Servers.SQL2k.Objects
         ''' Always reports the trigger node type. The setter discards any value, so the type cannot
         ''' be changed.
         ''' </summary>
-        Public Overloads Property NodeType() As Integer
+        Public Overloads Property NodeType() As Integer Implements ITreeViewNodeContainable.NodeType
             Get
-                NodeType = TREEVIEW_NODE_TYPE.TREEVIEW_NODE_TRIGGER
+                NodeType = TREEVIEW_NODE_TYPE.TRIGGER
             End Get
             Set(ByVal Value As Integer)
                 'Do nothing.
@@ -106,13 +106,13 @@ Namespace Database.Servers.SQL2k.Objects
             'Trigger's cannot have dependents and are a parent-only object.
         End Sub
 
-        Public ReadOnly Property DatabaseName() As String
+        Public ReadOnly Property DatabaseName() As String Implements IDiagramProvider.DatabaseName
             Get
                 Return Me.DBManager.DatabaseName
             End Get
         End Property
 
-        Public ReadOnly Property ServerName() As String
+        Public ReadOnly Property ServerName() As String Implements IDiagramProvider.ServerName
             Get
                 Return Me.DBManager.ServerName
             End Get
@@ -187,23 +187,23 @@ Namespace Database.Servers.SQL2k.Objects
                                     ' UPDATE_TRIGGER. The columns are read in a different order
                                     ' from the stereotypes: 2, 4, 3, 5, 1.
                                     If .GetColumnBool(1, 2) = bJustGetHasAccess Then
-                                        enmStereotype += STEREOTYPE_TYPE.INSERT_TRIGGER
+                                        enmStereotype += STEREOTYPE_TYPE.FIRES_ON_DELETE
                                     End If
 
                                     If .GetColumnBool(1, 4) = bJustGetHasAccess Then
-                                        enmStereotype += STEREOTYPE_TYPE.UPDATE_TRIGGER
+                                        enmStereotype += STEREOTYPE_TYPE.FIRES_AFTER
                                     End If
 
                                     If .GetColumnBool(1, 3) = bJustGetHasAccess Then
-                                        enmStereotype += STEREOTYPE_TYPE.DELETE_TRIGGER
+                                        enmStereotype += STEREOTYPE_TYPE.FIRES_ON_INSERT
                                     End If
 
                                     If .GetColumnBool(1, 5) = bJustGetHasAccess Then
-                                        enmStereotype += STEREOTYPE_TYPE.INSTEADOF_TRIGGER
+                                        enmStereotype += STEREOTYPE_TYPE.FIRES_INSTEAD_OF
                                     End If
 
                                     If .GetColumnBool(1, 1) = bJustGetHasAccess Then
-                                        enmStereotype += STEREOTYPE_TYPE.FOR_TRIGGER
+                                        enmStereotype += STEREOTYPE_TYPE.FIRES_ON_UPDATE
                                     End If
                                 End With
                             End If

@@ -20,10 +20,10 @@ Public Class View
     ' ITreeViewNodeContainable
 
     ' Properties
-    Public Shadows Property NodeType() As Integer
+    Public Shadows Property NodeType() As Integer Implements SQLDiagrams_Class_Library.GUI.ITreeViewNodeContainable.NodeType
         Get
             ' Always reports NODE_DATABASE_VIEW; any value assigned is discarded.
-            Return ENUM_NODETYPE.NODE_DATABASE_VIEW
+            Return TREEVIEW_NODE_TYPE.VIEW
         End Get
         Set(ByVal Value As Integer)
         End Set
@@ -88,13 +88,13 @@ Public Class View
     End Sub
 
 
-    Public ReadOnly Property DatabaseName() As String
+    Public ReadOnly Property DatabaseName() As String Implements SQLDiagrams_Class_Library.Diagrams.IDiagramProvider.DatabaseName
         Get
             Return (Me.DBManager.DatabaseName)
         End Get
     End Property
 
-    Public ReadOnly Property ServerName() As String
+    Public ReadOnly Property ServerName() As String Implements SQLDiagrams_Class_Library.Diagrams.IDiagramProvider.ServerName
         Get
             Return (Me.DBManager.ServerName)
         End Get
@@ -161,7 +161,7 @@ Public Class View
                     ' In the children pass the other object uses this view, so the direction comes
                     ' from ObjectB.
                     objRelatationship = objResultset.Relationship.AddRelationshipRow("", objRelationshipType, objStereotype, CInt(dsRelationshipsResultset.RELATIONSHIP_DIRECTION_TYPES.RELATIONSHIP_DIRECTION_FROM_OBJECT_B), CInt(dsRelationshipsResultset.RELATIONSHIP_MULTIPLICITY_TYPES.RELATIONSHIP_MULTIPLICITY_ONE_TO_ONE))
-                    objResultset.ObjectA.AddObjectARow(Me.Name, Me.Owner, CType(Database.Servers.SQL2k.DBManager.DBOBJECT_TYPE.DBOBJECT_VIEW, Integer), Me.DBManager.ServerName, CType(Me.DBManager.ServerType, Integer), Me.DBManager.DatabaseName, objRelatationship)
+                    objResultset.ObjectA.AddObjectARow(Me.Name, Me.Owner, CType(SQLDiagrams_Class_Library.Database.Servers.SQL2k.DBManager.DBOBJECT_TYPE.DBOBJECT_VIEW, Integer), Me.DBManager.ServerName, CType(Me.DBManager.ServerType, Integer), Me.DBManager.DatabaseName, objRelatationship)
                     objResultset.ObjectB.AddObjectBRow(objQueryResults.GetColumnString(iCounter, 2), objQueryResults.GetColumnString(iCounter, 3), CType(Me.DBManager.MapSQLDMOObjectTypeToRelationshipsShapeType(CType(objQueryResults.GetColumnString(iCounter, 1), SQLDMO_OBJECT_TYPE)), Integer), Me.DBManager.ServerName, CType(Me.DBManager.ServerType, Integer), Me.DBManager.DatabaseName, objRelatationship)
 
                 Next
