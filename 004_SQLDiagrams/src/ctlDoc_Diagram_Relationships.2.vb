@@ -163,9 +163,9 @@ Partial Public Class ctlDoc_Diagram_Relationships
             objXMLDoc.XmlResolver = Nothing
             objXMLDoc.LoadXml(szSerializedXML)
             ' LoadModel takes a file path, so the XML is first written to a fixed file under the
-            ' startup folder. Each open overwrites that file.
-            objXMLDoc.Save(System.Windows.Forms.Application.StartupPath & "\~Diagram.xml")
-            ERMDiagram.LoadModel(System.Windows.Forms.Application.StartupPath & "\~Diagram.xml")
+            ' user's temporary folder. Each open overwrites that file.
+            objXMLDoc.Save(System.IO.Path.Combine(System.IO.Path.GetTempPath(), "~Diagram.xml"))
+            ERMDiagram.LoadModel(System.IO.Path.Combine(System.IO.Path.GetTempPath(), "~Diagram.xml"))
         Catch
             ErrorHandlerHelper.RaiseError(Me.Name, "OpenDiagramFromXML", "", "")
         End Try

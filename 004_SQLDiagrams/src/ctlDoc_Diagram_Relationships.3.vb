@@ -434,10 +434,10 @@ Partial Public Class ctlDoc_Diagram_Relationships
                       Dim objShape As RelationshipsShape = AddObjectToDiagram(SERVER_TYPE.SQL_2000, objDatabaseObject.DBManager.ServerName, objDatabaseObject.DBManager.DatabaseName, objDatabaseObject.DBManager.MapTreeviewObjectTypeToRelationshipsShapeType(objItem.NodeType), objDatabaseObject.Name, objDatabaseObject.Owner, Nothing)
 
                       If Not IsNothing(objShape) Then
-                        ' DragEventArgs X and Y are screen coordinates; the parent's offset is
-                        ' subtracted. Example: a drop at (500, 300) with the parent at (100, 50)
-                        ' places the shape at (400, 250).
-                        objShape.Location = New Point(e.X - Me.Parent.Left, e.Y - Me.Parent.Top)
+                        ' DragEventArgs X and Y are screen coordinates; they are taken to the
+                        ' diagram's client area, then to model coordinates (scroll and zoom).
+                        Dim pntDrop As Point = Me.ERMDiagram.PointToClient(New Point(e.X, e.Y))
+                        objShape.Location = Me.ERMDiagram.PointToModel(pntDrop.X, pntDrop.Y)
                         AddRelatedShapes(objShape, Nothing, False, True)
                       End If
 
@@ -492,7 +492,7 @@ Partial Public Class ctlDoc_Diagram_Relationships
   End Function
 
   Public Function CanRedo() As Boolean Implements SQLDiagrams_Class_Library.GUI.IMenuCommands.CanRedo
-    If Me.ERMDiagram.UndoList.Count > 0 Then Return True
+    If Me.ERMDiagram.UndoList.UndoPointer < Me.ERMDiagram.UndoList.Count - 1 Then Return True
     Return False
   End Function
 

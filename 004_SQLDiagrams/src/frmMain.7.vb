@@ -737,7 +737,7 @@ Partial Public Class frmMain
 #Region " DocumentManager Events "
 
     ''' <summary>
-    ''' Closes and disposes the MDI child whose diagram control is the focused document's control.
+    ''' Closes and disposes the MDI child whose diagram control is the pressed document's control.
     ''' </summary>
     Private Sub DocumentManager_CloseButtonPressed(ByVal sender As Object, _
            ByVal e As DocumentManager.CloseButtonPressedEventArgs) _
@@ -746,9 +746,8 @@ Partial Public Class frmMain
         Try
             'Close form and release control if user presses close button on Document.
             For Each objChildForm In Me.MdiChildren
-                ' With no focused document this throws, and the error is reported through
-                ' RaiseError.
-                If Me.DocumentManager.FocusedDocument.Control Is objChildForm.DiagramControl Then
+                ' The pressed document's form is closed, whichever document has the focus.
+                If e.Document.Control Is objChildForm.DiagramControl Then
                     ' IsClosing is set before Close, so it is already True while the Closing
                     ' handlers run.
                     objChildForm.IsClosing = True

@@ -52,6 +52,7 @@ Partial Public Class frmMain
                         frmBaseform.Activate()
                         ' Merges the child's ToolbarCommandLinks into the diagram toolbar so it
                         ' shows the active diagram's commands.
+                        C1CommandHolder.UnmergeCommandLinks(Me.C1ToolBar_Diagram.CommandLinks, Me.C1ToolBar_Diagram.CommandLinks, frmBaseform.ToolbarCommandLinks)
                         C1CommandHolder.MergeCommandLinks(Me.C1ToolBar_Diagram.CommandLinks, Me.C1ToolBar_Diagram.CommandLinks, frmBaseform.ToolbarCommandLinks)
                         Exit For
                     End If
@@ -136,6 +137,8 @@ Partial Public Class frmMain
                                     RemoveHandler ctlDiagramRelationships.CodePreviewToggled, AddressOf CodePreviewToggled
                                     RemoveHandler ctlDiagramRelationships.CodePreviewChanged, AddressOf CodePreviewChanged
                                     RemoveHandler ctlDiagramRelationships.ProgressChanged, AddressOf OnProgressChanged
+                                    ' The overview stops once the diagram it shows is closed.
+                                    If Overview.Model Is ctlDiagramRelationships.ERMDiagram Then DiagramOverviewToggled(Nothing, False)
 
                                     ' The Closing handler is detached here only for relationship
                                     ' diagrams.

@@ -8,8 +8,18 @@ Namespace DocumentManager
     Public Class CloseButtonPressedEventArgs
         Inherits EventArgs
 
-        Friend Sub New()
+        Private m_objDocument As Document
+
+        Friend Sub New(ByVal doc As Document)
+            m_objDocument = doc
         End Sub
+
+        ''' <summary>The document whose close button (or tab menu Close) was pressed.</summary>
+        Public ReadOnly Property Document() As Document
+            Get
+                Return m_objDocument
+            End Get
+        End Property
     End Class
 
     ''' <summary>
@@ -182,7 +192,7 @@ Namespace DocumentManager
         End Sub
 
         Private Sub Close_Click(ByVal sender As Object, ByVal e As EventArgs)
-            If m_objFocused IsNot Nothing Then RaiseEvent CloseButtonPressed(Me, New CloseButtonPressedEventArgs)
+            If m_objFocused IsNot Nothing Then RaiseEvent CloseButtonPressed(Me, New CloseButtonPressedEventArgs(m_objFocused))
         End Sub
     End Class
 
