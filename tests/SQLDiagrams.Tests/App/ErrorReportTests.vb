@@ -34,6 +34,7 @@ Namespace App
             Finally
                 objReceiver.Kill()
                 objReceiver.WaitForExit()
+                If Directory.Exists(szFolder) Then Directory.Delete(szFolder, True)
             End Try
         End Sub
 
@@ -61,6 +62,7 @@ Namespace App
                 Return objUser.Send(bWithException)
             Finally
                 AppDomain.Unload(objDomain)
+                File.Delete(szConfig)
             End Try
         End Function
 

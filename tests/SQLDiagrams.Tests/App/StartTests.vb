@@ -5,12 +5,12 @@ Namespace App
     Public Class StartTests
 
         ''' <summary>
-        ''' Presses OK on each notice that is up (the component's licence notice, then the evaluation
-        ''' reminder once its countdown lets OK be pressed), as a user would.
+        ''' Presses OK on the evaluation reminder once its countdown lets OK be pressed, as a user
+        ''' would; the component's licence notice is closed by TrialNotice.
         ''' </summary>
         Private Shared Sub PressOKOnNotices(ByVal sender As Object, ByVal e As EventArgs)
             For Each frmOpen As Form In Application.OpenForms.Cast(Of Form).ToArray()
-                If TypeOf frmOpen Is frmMain Then Continue For
+                If TypeOf frmOpen Is frmMain OrElse frmOpen.GetType().Name = "LicenseForm" Then Continue For
                 For Each ctlButton As Button In frmOpen.Controls.OfType(Of Button)()
                     If ctlButton.Text = "OK" AndAlso ctlButton.Enabled Then ctlButton.PerformClick()
                 Next
@@ -27,7 +27,7 @@ Namespace App
             Dim tmrUser As New Timer With {.Interval = 250}
             AddHandler tmrUser.Tick, AddressOf PressOKOnNotices
             tmrUser.Start()
-            Dim frm As New frmMain
+            Dim frm As frmMain = TrialNotice.Create(Function() New frmMain)
             tmrUser.Stop()
             Try
                 frm.Show()
