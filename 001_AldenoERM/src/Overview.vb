@@ -424,10 +424,11 @@ Partial Public Class Overview
 
     Private Function GetScaledAdjustableArrowCap(ByVal objSource As AdjustableArrowCap, ByVal dblScale As Single) As AdjustableArrowCap
         ' At scale 1 the line's own cap is returned. Otherwise a clone is resized, so the
-        ' source cap is never changed; scale 0.2 turns a 5 by 5 cap into 1 by 1.
+        ' source cap is never changed; scale 0.2 turns a 5 by 5 cap into 1 by 1. The copy is made
+        ' as a new AdjustableArrowCap, as Clone may hand back a plain CustomLineCap.
         If dblScale = 1 Then Return objSource
 
-        Dim objCap As AdjustableArrowCap = CType(objSource.Clone, AdjustableArrowCap)
+        Dim objCap As New AdjustableArrowCap(objSource.Width, objSource.Height, objSource.Filled)
         objCap.Width = objSource.Width * dblScale
         objCap.Height = objSource.Height * dblScale
         Return objCap

@@ -114,9 +114,11 @@ Namespace C1.Win.C1Command
         End Sub
 
         ''' <summary>
-        ''' One item per MDI child of the holder's form; the active one is checked.
+        ''' One item per MDI child of the holder's form; the active one is checked. A hidden item
+        ''' comes first so that the menu opens (and is filled again) even with no windows.
         ''' </summary>
         Private Sub AddWindowItems(ByVal colItems As ToolStripItemCollection, ByVal objList As C1CommandMdiList)
+            colItems.Add(New ToolStripMenuItem With {.Available = False})
             If objList.m_objHolder Is Nothing OrElse objList.m_objHolder.Owner Is Nothing Then Return
             Dim objForm As Form = objList.m_objHolder.Owner.FindForm()
             If objForm Is Nothing Then Return

@@ -131,6 +131,7 @@ Namespace DocumentManager
         Public Sub AddDocument(ByVal doc As Document)
             Dim objPage As New TabPage(doc.Text)
             doc.Control.Dock = DockStyle.Fill
+            doc.Control.Visible = True
             objPage.Controls.Add(doc.Control)
             doc.m_objPage = objPage
             doc.m_objTabStrip = m_objStrip
@@ -140,7 +141,8 @@ Namespace DocumentManager
         End Sub
 
         ''' <summary>
-        ''' Removes the document's tab; its control is taken out of the tab but not disposed.
+        ''' Removes the document's tab; its control is hidden and taken out of the tab but not
+        ''' disposed.
         ''' </summary>
         Public Sub RemoveDocument(ByVal doc As Document)
             If doc.m_objTabStrip IsNot m_objStrip Then Return
@@ -148,8 +150,9 @@ Namespace DocumentManager
             m_objStrip.m_colDocuments.Remove(doc)
             doc.m_objPage = Nothing
             doc.m_objTabStrip = Nothing
-            objPage.Controls.Remove(doc.Control)
+            doc.Control.Visible = False
             m_objStrip.TabPages.Remove(objPage)
+            objPage.Controls.Remove(doc.Control)
             objPage.Dispose()
             If m_objStrip.SelectedTab Is Nothing AndAlso m_objStrip.TabPages.Count > 0 Then m_objStrip.SelectedIndex = 0
             UpdateFocus()
