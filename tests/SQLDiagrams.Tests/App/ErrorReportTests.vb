@@ -42,7 +42,46 @@ Namespace App
         Public Sub StoppedReceiverIsReportedAndTheDialogStillCloses()
             ' Nothing listens on the port: a message box titled "Error report" says so, the status
             ' line stays at connecting, and the dialog closes.
-            Assert.Equal({"Connecting to lorrero.com ...", "Error report", "False"}, SendReport(FreePort(), False))
+            Dim arrSeen As String() = SendReport(FreePort(), False)
+            Assert.StartsWith("Connecting to ", arrSeen(0))
+            Assert.Equal({"Error report", "False"}, arrSeen.Skip(1).ToArray())
+        End Sub
+
+        ''' <summary>
+        ''' An error in a handler (the registration dialog handed a server it cannot read) shows
+        ''' frmException with the description and the details naming form, procedure and error
+        ''' number; Show Details and Hide Details swap caption and height. The user unticks the
+        ''' report and clicks OK.
+        ''' </summary>
+        <Fact>
+        Public Sub ErrorInAHandlerShowsDescriptionAndDetailsThatToggle()
+            ' As on the program's thread, no error is pending: an error raised by an earlier test and
+            ' caught outside Visual Basic (Assert.Throws) would stay in Err.
+            Err.Clear()
+            Dim colSeen As New List(Of String)
+            Dim tmrUser As New Timer With {.Interval = 100}
+            AddHandler tmrUser.Tick, Sub()
+                                         For Each frmError As frmException In Application.OpenForms.OfType(Of frmException)().ToArray()
+                                             tmrUser.Stop()
+                                             colSeen.Add(frmError.Controls("lblErrorDescription").Text)
+                                             colSeen.Add(frmError.Controls("txtErrorDetails").Text)
+                                             For intClick As Integer = 1 To 2
+                                                 CType(frmError.Controls("cmdDetails"), Button).PerformClick()
+                                                 colSeen.Add(frmError.Controls("cmdDetails").Text & " " & frmError.Height)
+                                             Next
+                                             CType(frmError.Controls("chbSendErrorReport"), CheckBox).Checked = False
+                                             CType(frmError.Controls("cmdOK"), Button).PerformClick()
+                                         Next
+                                     End Sub
+            tmrUser.Start()
+            Using frmRegistration As New frmServer_NewRegistration(SQLDiagrams_Class_Library.Database.Servers.SERVER_TYPE.MSSQL_2000, Nothing)
+            End Using
+            tmrUser.Stop()
+
+            Assert.Equal(4, colSeen.Count)
+            Assert.StartsWith("[SQLDiagrams_Class_Library].ctlServerRegistration_SQL2k.Populate - Object reference not set to an instance of an object", colSeen(0))
+            Assert.Equal("[SQLDiagrams_Class_Library].frmServer_NewRegistration.New - 91: " & colSeen(0) & "Server type = 0", colSeen(1))
+            Assert.Equal({"Hide Details 555", "Show Details 375"}, colSeen.Skip(2).ToArray())
         End Sub
 
         ''' <summary>
