@@ -1,5 +1,4 @@
 Imports System.ComponentModel
-Imports System.IO
 
 ''' <summary>
 ''' The component's licence, returned by LicenseProvider when a key is present. No key

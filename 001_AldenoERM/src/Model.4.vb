@@ -70,9 +70,9 @@ Partial Public Class Model
 
             If Not (components Is Nothing) Then
                 components.Dispose()
-            End If
-            If Not (mobjLicense Is Nothing) Then
-                mobjLicense.Dispose()
+                If Not (mobjLicense Is Nothing) Then
+                    mobjLicense.Dispose()
+                End If
             End If
 
         End If

@@ -33,6 +33,13 @@ Public MustInherit Class TypedDataTable(Of TRow As DataRow)
     End Function
 
     ''' <summary>
+    ''' Makes each new row a TRow, through its (builder) constructor.
+    ''' </summary>
+    Protected Overrides Function NewRowFromBuilder(ByVal builder As DataRowBuilder) As DataRow
+        Return CType(Activator.CreateInstance(GetType(TRow), Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic, Nothing, New Object() {builder}, Nothing), DataRow)
+    End Function
+
+    ''' <summary>
     ''' Adds a column; a hidden one carries a relation key and is not written to XML.
     ''' </summary>
     Protected Function AddColumn(ByVal szName As String, ByVal objType As Type, Optional ByVal bHidden As Boolean = False) As DataColumn

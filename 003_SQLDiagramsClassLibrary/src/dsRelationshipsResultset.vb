@@ -72,10 +72,6 @@ Public Class dsRelationshipsResultset
         Public Function AddRelationshipRow(ByVal Name As String, ByVal Type As Integer, ByVal StereotypeType As Integer, ByVal Direction As Integer, ByVal Multiplicity As Integer) As RelationshipRow
             Return AddTypedRow(Nothing, Nothing, Name, Type, StereotypeType, Direction, Multiplicity)
         End Function
-
-        Protected Overrides Function NewRowFromBuilder(ByVal builder As DataRowBuilder) As DataRow
-            Return New RelationshipRow(builder)
-        End Function
     End Class
 
     Public Class RelationshipRow
@@ -145,11 +141,6 @@ Public Class dsRelationshipsResultset
 
         Public Function AddObjectBRow(ByVal ObjectName As String, ByVal ObjectOwner As String, ByVal ObjectType As Integer, ByVal ServerName As String, ByVal ServerType As Integer, ByVal DatabaseName As String, ByVal parentRelationshipRow As RelationshipRow) As TRow
             Return AddTypedRow(parentRelationshipRow, "Relationship_" & Me.TableName, ObjectName, ObjectOwner, ObjectType, ServerName, ServerType, DatabaseName)
-        End Function
-
-        Protected Overrides Function NewRowFromBuilder(ByVal builder As DataRowBuilder) As DataRow
-            If GetType(TRow) Is GetType(ObjectARow) Then Return New ObjectARow(builder)
-            Return New ObjectBRow(builder)
         End Function
     End Class
 

@@ -98,24 +98,20 @@ Public Class dsSQLDProject
 
 #Region "Tables"
     Public Class SQLDProjectDataTable
-        Inherits TypedDataTable(Of SQLDProjectRow)
+        Inherits TypedDataTable(Of DataRow)
 
         Public Sub New()
             MyBase.New("SQLDProject")
             AddKeyColumn("SQLDProject_Id")
         End Sub
 
-        Public Function AddSQLDProjectRow() As SQLDProjectRow
+        Public Function AddSQLDProjectRow() As DataRow
             Return AddTypedRow(Nothing, Nothing)
-        End Function
-
-        Protected Overrides Function NewRowFromBuilder(ByVal builder As DataRowBuilder) As DataRow
-            Return New SQLDProjectRow(builder)
         End Function
     End Class
 
     Public Class ProjectManifestDataTable
-        Inherits TypedDataTable(Of ProjectManifestRow)
+        Inherits TypedDataTable(Of DataRow)
 
         Public Sub New()
             MyBase.New("ProjectManifest")
@@ -123,17 +119,13 @@ Public Class dsSQLDProject
             AddColumn("SQLDProject_Id", GetType(Integer), True)
         End Sub
 
-        Public Function AddProjectManifestRow(ByVal parentSQLDProjectRow As SQLDProjectRow) As ProjectManifestRow
+        Public Function AddProjectManifestRow(ByVal parentSQLDProjectRow As DataRow) As DataRow
             Return AddTypedRow(parentSQLDProjectRow, "SQLDProject_ProjectManifest")
-        End Function
-
-        Protected Overrides Function NewRowFromBuilder(ByVal builder As DataRowBuilder) As DataRow
-            Return New ProjectManifestRow(builder)
         End Function
     End Class
 
     Public Class VersionDataTable
-        Inherits TypedDataTable(Of VersionRow)
+        Inherits TypedDataTable(Of DataRow)
 
         Public Sub New()
             MyBase.New("Version")
@@ -144,17 +136,13 @@ Public Class dsSQLDProject
             AddColumn("ProjectManifest_Id", GetType(Integer), True)
         End Sub
 
-        Public Function AddVersionRow(ByVal Major As Integer, ByVal Minor As Integer, ByVal Build As Integer, ByVal Revision As Integer, ByVal parentProjectManifestRow As ProjectManifestRow) As VersionRow
+        Public Function AddVersionRow(ByVal Major As Integer, ByVal Minor As Integer, ByVal Build As Integer, ByVal Revision As Integer, ByVal parentProjectManifestRow As DataRow) As DataRow
             Return AddTypedRow(parentProjectManifestRow, "ProjectManifest_Version", Major, Minor, Build, Revision)
-        End Function
-
-        Protected Overrides Function NewRowFromBuilder(ByVal builder As DataRowBuilder) As DataRow
-            Return New VersionRow(builder)
         End Function
     End Class
 
     Public Class ProjectDataDataTable
-        Inherits TypedDataTable(Of ProjectDataRow)
+        Inherits TypedDataTable(Of DataRow)
 
         Public Sub New()
             MyBase.New("ProjectData")
@@ -162,12 +150,8 @@ Public Class dsSQLDProject
             AddColumn("SQLDProject_Id", GetType(Integer), True)
         End Sub
 
-        Public Function AddProjectDataRow(ByVal parentSQLDProjectRow As SQLDProjectRow) As ProjectDataRow
+        Public Function AddProjectDataRow(ByVal parentSQLDProjectRow As DataRow) As DataRow
             Return AddTypedRow(parentSQLDProjectRow, "SQLDProject_ProjectData")
-        End Function
-
-        Protected Overrides Function NewRowFromBuilder(ByVal builder As DataRowBuilder) As DataRow
-            Return New ProjectDataRow(builder)
         End Function
     End Class
 
@@ -181,12 +165,8 @@ Public Class dsSQLDProject
             AddColumn("ProjectData_Id", GetType(Integer), True)
         End Sub
 
-        Public Function AddServerGroupRow(ByVal Name As String, ByVal parentProjectDataRow As ProjectDataRow) As ServerGroupRow
+        Public Function AddServerGroupRow(ByVal Name As String, ByVal parentProjectDataRow As DataRow) As ServerGroupRow
             Return AddTypedRow(parentProjectDataRow, "ProjectData_ServerGroup", Name)
-        End Function
-
-        Protected Overrides Function NewRowFromBuilder(ByVal builder As DataRowBuilder) As DataRow
-            Return New ServerGroupRow(builder)
         End Function
     End Class
 
@@ -204,10 +184,6 @@ Public Class dsSQLDProject
         Public Function AddServerRow(ByVal DisplayName As String, ByVal Type As Integer, ByVal parentServerGroupRow As ServerGroupRow) As ServerRow
             Return AddTypedRow(parentServerGroupRow, "ServerGroup_Server", DisplayName, Type)
         End Function
-
-        Protected Overrides Function NewRowFromBuilder(ByVal builder As DataRowBuilder) As DataRow
-            Return New ServerRow(builder)
-        End Function
     End Class
 
     Public Class SQL2kDataTable
@@ -223,10 +199,6 @@ Public Class dsSQLDProject
 
         Public Function AddSQL2kRow(ByVal ServerName As String, ByVal UserName As String, ByVal Password As String, ByVal parentServerRow As ServerRow) As SQL2kRow
             Return AddTypedRow(parentServerRow, "Server_SQL2k", ServerName, UserName, Password)
-        End Function
-
-        Protected Overrides Function NewRowFromBuilder(ByVal builder As DataRowBuilder) As DataRow
-            Return New SQL2kRow(builder)
         End Function
     End Class
 
@@ -245,46 +217,10 @@ Public Class dsSQLDProject
         Public Function AddDatabaseDiagramRow(ByVal Name As String, ByVal SerializedXML As String, ByVal Database As String, ByVal Type As Integer, ByVal parentServerRow As ServerRow) As DatabaseDiagramRow
             Return AddTypedRow(parentServerRow, "Server_DatabaseDiagram", Name, SerializedXML, Database, Type)
         End Function
-
-        Protected Overrides Function NewRowFromBuilder(ByVal builder As DataRowBuilder) As DataRow
-            Return New DatabaseDiagramRow(builder)
-        End Function
     End Class
 #End Region
 
 #Region "Rows"
-    Public Class SQLDProjectRow
-        Inherits DataRow
-
-        Friend Sub New(ByVal builder As DataRowBuilder)
-            MyBase.New(builder)
-        End Sub
-    End Class
-
-    Public Class ProjectManifestRow
-        Inherits DataRow
-
-        Friend Sub New(ByVal builder As DataRowBuilder)
-            MyBase.New(builder)
-        End Sub
-    End Class
-
-    Public Class VersionRow
-        Inherits DataRow
-
-        Friend Sub New(ByVal builder As DataRowBuilder)
-            MyBase.New(builder)
-        End Sub
-    End Class
-
-    Public Class ProjectDataRow
-        Inherits DataRow
-
-        Friend Sub New(ByVal builder As DataRowBuilder)
-            MyBase.New(builder)
-        End Sub
-    End Class
-
     Public Class ServerGroupRow
         Inherits DataRow
 

@@ -144,9 +144,7 @@ Public Class frmException
             ' The address is the ErrorReportUrl setting (appSettings in SQLDiagrams.exe.config); without
             ' one, the web service's own address.
             Dim szErrorReportUrl As String = System.Configuration.ConfigurationManager.AppSettings("ErrorReportUrl")
-            If szErrorReportUrl = "" Then szErrorReportUrl = "http://active.lorrero.com/errorreports_add.asp"
-
-            btaResponse = objWebClient.UploadValues(szErrorReportUrl, "POST", objFields)
+            btaResponse = objWebClient.UploadValues(IIf(szErrorReportUrl = "", "http://active.lorrero.com/errorreports_add.asp", szErrorReportUrl), "POST", objFields)
 
             lblErrorDescription.Text = "Report sent."
 

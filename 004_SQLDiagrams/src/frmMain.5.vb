@@ -244,7 +244,7 @@ Partial Public Class frmMain
             ErrorHandlerHelper.RaiseError(Me.Name, "TreeView_AddServer", "", "")
         Finally
             ' ShowDialog does not dispose the form when it closes, so it is disposed here.
-            frmRegistration.Dispose()
+            If Not IsNothing(frmRegistration) Then frmRegistration.Dispose()
             Me.Cursor = Cursors.Default
         End Try
     End Sub
@@ -267,6 +267,7 @@ Partial Public Class frmMain
                 ' Groups are matched by display text, so szServerGroupName must equal a group
                 ' node's Text exactly.
                 If ndServerGroup.Text = szServerGroupName Then Exit For
+                ndServerGroup = Nothing
             Next ndServerGroup
 
             'Choosing the right manager

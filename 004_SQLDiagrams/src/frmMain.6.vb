@@ -36,10 +36,13 @@ Partial Public Class frmMain
 
                 objReturn = .ShowDialog
                 If CInt(objReturn) = CInt(System.Windows.Forms.DialogResult.OK) Then
-                    ' New Project runs first so that a project object and the tree's root node
-                    ' exist before the next line reads Nodes(0). Close Project removes every node,
-                    ' including the root.
-                    mnuFile_NewProject.PerformClick()
+                    ' A project open before is closed, then a project object and the tree's root
+                    ' node are made (as New Project makes them, without its dialogs) before the
+                    ' next lines read Nodes(0). Close Project removes every node, including the root.
+                    If Not IsNothing(g_objProject) Then mnuFile_CloseProject.PerformClick()
+                    g_objProject = New General.Project
+                    TreeView.Nodes.Add(1, "Server Groups").Tag = New TreeViewNodeContainer(TREEVIEW_NODE_TYPE.TYPE_ROOT_SERVERS_FOLDER, Database.Servers.SERVER_TYPE.UNDEFINED, g_objProject)
+                    TreeView.Nodes(0).LeftImages.Add(TREEVIEW_ICON.DATABASE_SERVERS)
                     TreeView.Nodes(0).Nodes.Clear()
                     Try
                         g_objProject.Open(.FileName)
@@ -74,7 +77,7 @@ Partial Public Class frmMain
                                         TreeView_AddServer(objGroupRow.Name, _
                                             Database.Servers.SERVER_TYPE.eServer_SQL2k, _
                                             objSQL2kCopy.ServerName, objSQL2kCopy.UserName, _
-                                            CStr(IIf(IsDBNull(objSQL2kCopy.Password), "", objSQL2kCopy.Password)), False)
+                                            If(objSQL2kCopy.IsPasswordNull, "", objSQL2kCopy.Password), False)
 
                                         objSQL2kCopy = Nothing
                                         objSQL2kRow = Nothing
@@ -84,6 +87,7 @@ Partial Public Class frmMain
                             Next
                             objGroupRow = Nothing
                         Next
+                        TreeView.Nodes(0).Expanded = True
 
                         ' The project file name is appended to the current title. For example,
                         ' "SQL Diagrams" becomes "SQL Diagrams - sales.sdg".

@@ -103,7 +103,7 @@ Partial Public Class frmServer_NewRegistration
 		'
 		'cmdOK
 		'
-		Me.cmdOK.DialogResult = System.Windows.Forms.DialogResult.OK
+		Me.cmdOK.DialogResult = System.Windows.Forms.DialogResult.None
 		Me.cmdOK.Enabled = False
 		Me.cmdOK.FlatStyle = System.Windows.Forms.FlatStyle.System
 		Me.cmdOK.Font = New System.Drawing.Font("Tahoma", 8)

@@ -64,10 +64,10 @@ Partial Public Class frmServer_NewRegistration
                     ' implement IServerRegistrationControl.
                     With CType(pnlServerConnection.Controls(0), SQLDiagrams_Class_Library.Database.Servers.IServerRegistrationControl)
                         If .ValidateSettings = True Then
-                            Me.Close()
+                            Me.DialogResult = Windows.Forms.DialogResult.OK
                         Else
-                            ' cmdOK carries DialogResult OK, so without resetting it to None the
-                            ' dialog would still close when the settings fail.
+                            ' cmdOK carries no DialogResult (under Mono a button's DialogResult
+                            ' closes the dialog at once), so it stays open when the settings fail.
                             Me.DialogResult = Windows.Forms.DialogResult.None
                         End If
                     End With

@@ -2,7 +2,6 @@
 ' toolbars that show them (C1CommandBars.vb) are built on MenuStrip, ToolStrip and ContextMenuStrip.
 
 Imports System.ComponentModel
-Imports System.Collections.Generic
 
 Namespace C1.Win.C1Command
 

@@ -2,7 +2,6 @@
 ' C1CommandDock), built on MenuStrip, ToolStrip and Panel.
 
 Imports System.ComponentModel
-Imports System.Collections.Generic
 
 Namespace C1.Win.C1Command
 

@@ -1,7 +1,6 @@
 ' Stand-in for DockingSuite (dock hosts along the form's edges, docked panels and dockable
 ' controls), built on Panel, with a drag edge on each host in place of a Splitter.
 
-Imports System.Collections.Generic
 
 Namespace DockingSuite
 

@@ -1,7 +1,6 @@
 ' Stand-in for DocumentManager (namespace and control that show documents as tabs), built on
 ' TabControl, with a close button and a per-tab Close menu.
 
-Imports System.Collections.Generic
 
 Namespace DocumentManager
 

@@ -2,7 +2,6 @@
 ' its nodes and node collections), built on the Windows Forms TreeView.
 
 Imports System.ComponentModel
-Imports System.Collections.Generic
 
 Namespace Infragistics.Win
 
@@ -450,7 +449,7 @@ Namespace Infragistics.Win.UltraWinTree
         ''' </summary>
         Protected Overrides Sub OnDrawNode(ByVal e As DrawTreeNodeEventArgs)
             Dim objNode As UltraTreeNode = TryCast(e.Node, UltraTreeNode)
-            If objNode Is Nothing OrElse objNode.RightImages.m_colImages.Count = 0 OrElse e.Bounds.IsEmpty Then
+            If objNode Is Nothing OrElse (objNode.RightImages.m_colImages.Count = 0 AndAlso (e.State And TreeNodeStates.Selected) = 0) OrElse e.Bounds.IsEmpty Then
                 e.DrawDefault = True
                 MyBase.OnDrawNode(e)
                 Return

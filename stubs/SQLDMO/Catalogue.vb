@@ -695,7 +695,7 @@ Namespace SQLDMO
                 ' 4 sp_helpconstraint: type, name, delete action, update action, enabled, for replication, keys
                 Dim parts As List(Of String) = NameParts(Literal(sql, "sp_helpconstraint '"))
                 Dim tbl As CatObject = Find({8}, parts.Last(), OwnerOf(parts))
-                If tbl Is Nothing Then Throw New System.Runtime.InteropServices.COMException("[Microsoft][ODBC SQL Server Driver][SQL Server]The object '" & String.Join(".", parts) & "' does not exist in database '" & Name & "'.", -2147217900)
+                If tbl Is Nothing Then Throw New System.Runtime.InteropServices.COMException("The object '" & String.Join(".", parts) & "' does not exist in database '" & Name & "'.", -2147217900)
                 For Each k As CatKey In tbl.Keys
                     Dim na As String = "(n/a)"
                     Select Case k.Kind
@@ -748,7 +748,7 @@ Namespace SQLDMO
                     Next
                 Next
             Else
-                Throw New System.Runtime.InteropServices.COMException("[Microsoft][ODBC SQL Server Driver][SQL Server]The stand-in server does not answer this statement: " & sql, -2147217900)
+                Throw New System.Runtime.InteropServices.COMException("The stand-in server does not answer this statement: " & sql, -2147217900)
             End If
             Return rows
         End Function
@@ -790,7 +790,7 @@ Namespace SQLDMO
         ''' <summary>Checks the server and the login as SQL Server would; throws like the COM library on failure.</summary>
         Public Function Connect(ByVal szServer As String, ByVal bSecure As Boolean, ByVal szLogin As String, ByVal szPassword As String) As String
             Dim szFolder As String = ServerNames().Where(Function(n) Same(n, szServer)).Select(Function(n) Path.Combine(RootFolder(), n)).FirstOrDefault()
-            If szFolder Is Nothing Then Throw New System.Runtime.InteropServices.COMException("[Microsoft][ODBC SQL Server Driver][DBNETLIB]SQL Server does not exist or access denied.", -2147467259)
+            If szFolder Is Nothing Then Throw New System.Runtime.InteropServices.COMException("SQL Server does not exist or access denied.", -2147467259)
             If bSecure Then Return szFolder
             Dim szLogins As String = Path.Combine(szFolder, "logins.sql")
             If File.Exists(szLogins) Then
@@ -803,7 +803,7 @@ Namespace SQLDMO
                     End If
                 Next
             End If
-            Throw New System.Runtime.InteropServices.COMException("[Microsoft][ODBC SQL Server Driver][SQL Server]Login failed for user '" & szLogin & "'.", -2147203048)
+            Throw New System.Runtime.InteropServices.COMException("Login failed for user '" & szLogin & "'.", -2147203048)
         End Function
 
         Public Function LoadDatabases(ByVal szFolder As String) As List(Of CatDatabase)

@@ -1,6 +1,5 @@
 Imports System.Drawing.Drawing2D
 Imports System.Globalization
-Imports System.IO
 Imports System.Xml
 
 Namespace SVG

@@ -80,21 +80,6 @@ Namespace ERM
         End Sub
 
         <Fact>
-        Public Sub PressSelectsAndDragMovesTheShape()
-            Dim objModel As MouseModel = NewModel()
-
-            objModel.Press(60, 60)
-            Assert.Equal("first", Selected(objModel))
-
-            objModel.Drag(70, 75)
-            objModel.Drag(80, 90)
-            objModel.Release(80, 90)
-
-            Assert.Equal(New Point(60, 70), objModel.Shapes("first").Location)
-            Assert.Equal(New Point(240, 40), objModel.Shapes("second").Location)
-        End Sub
-
-        <Fact>
         Public Sub DraggingTheCornerHandleResizesTheShape()
             Dim objModel As MouseModel = NewModel()
 
@@ -131,16 +116,18 @@ Namespace ERM
         End Sub
 
         <Fact>
-        Public Sub UndoAndRedoAMove()
+        Public Sub PressSelectsDragMovesAndUndoAndRedoTheMove()
             Dim objModel As MouseModel = NewModel()
 
             objModel.Press(60, 60)
+            Assert.Equal("first", Selected(objModel))
             objModel.Drag(110, 160)
             objModel.Release(110, 160)
             objModel.Press(110, 160)
             objModel.Drag(130, 170)
             objModel.Release(130, 170)
             Assert.Equal(New Point(110, 150), objModel.Shapes("first").Location)
+            Assert.Equal(New Point(240, 40), objModel.Shapes("second").Location)
 
             Assert.True(objModel.KeyDown(Keys.Control Or Keys.Z))
             Assert.Equal(New Point(90, 140), objModel.Shapes("first").Location)

@@ -1,4 +1,3 @@
-Imports System.Linq
 Imports SQLDiagrams_Class_Library.Database.Servers.SQL2k
 Imports SQLDiagrams_Class_Library.Database.Servers.SQL2k.Objects
 

@@ -1,4 +1,3 @@
-Imports System.Linq
 Imports SQLDiagrams_Class_Library
 Imports SQLDiagrams_Class_Library.Database.Servers
 Imports SQLDiagrams_Class_Library.General

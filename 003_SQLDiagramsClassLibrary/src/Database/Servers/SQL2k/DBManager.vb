@@ -161,6 +161,8 @@ Public Class DBManager
 
     Public Property NodeType() As Integer Implements ITreeViewNodeContainable.NodeType
         Get
+            ' A DBManager is the object of a database node of the tree.
+            Return TREEVIEW_NODE_TYPE.DATABASE
         End Get
         Set(ByVal Value As Integer)
         End Set
