@@ -79,6 +79,8 @@ Partial Public Class ctlDoc_Diagram_Relationships
             m_objRootTreeNode = objRootTreeNode
             ' The diagram control gets the same root node, which it uses to resolve providers.
             ERMDiagram.MainFormRootTreeNode = objRootTreeNode
+            ' The diagram control is made with undo suspended; the document keeps an undo history.
+            ERMDiagram.UndoList.ResumeUndo()
             m_objServerGroupNode = objServerGroupTreeNode
             m_objOpeningNode = objOpeningNode
             m_szServerName = szServerName

@@ -442,7 +442,7 @@ Partial Public Class ctlDoc_Diagram_Relationships
                       End If
 
                       Me.ERMDiagram.ResumeModel()
-                      Me.ERMDiagram.RenderModel()
+                      Me.ERMDiagram.Refresh()
                       Me.ERMDiagram.DrawModel()
                       objShape = Nothing
                       objDatabaseObject = Nothing
