@@ -142,6 +142,8 @@ Namespace C1.Win.C1Command
             Try
                 For Each objItem As ToolStripItem In New ArrayList(colItems)
                     If TypeOf objItem.Tag Is MergeEntry Then CType(objItem.Tag, MergeEntry).Link.Command.QueryState()
+                    ' A submenu none of whose commands is shown is disabled.
+                    If TypeOf objItem Is ToolStripMenuItem AndAlso CType(objItem, ToolStripMenuItem).HasDropDownItems AndAlso Not QueryItems(CType(objItem, ToolStripMenuItem).DropDownItems) Then objItem.Enabled = False
                 Next
             Finally
                 m_bQuerying = bWasQuerying

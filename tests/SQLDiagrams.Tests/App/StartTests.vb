@@ -36,13 +36,8 @@ Namespace App
                 Dim colEnabled As New List(Of String)
                 For Each mnuTop As ToolStripMenuItem In CType(frm.Controls.Find("C1MainMenu", True)(0), MenuStrip).Items
                     mnuTop.ShowDropDown()
-                    ' Submenus (Diagram > Add Diagram...) only hold commands; their commands are asked below.
                     For Each mnuItem As ToolStripItem In mnuTop.DropDownItems
-                        If TypeOf mnuItem Is ToolStripMenuItem AndAlso CType(mnuItem, ToolStripMenuItem).HasDropDownItems Then
-                            CType(mnuItem, ToolStripMenuItem).ShowDropDown()
-                            Assert.DoesNotContain(CType(mnuItem, ToolStripMenuItem).DropDownItems.Cast(Of ToolStripItem), Function(i) i.Available AndAlso i.Enabled)
-                            CType(mnuItem, ToolStripMenuItem).HideDropDown()
-                        ElseIf mnuItem.Available AndAlso mnuItem.Enabled AndAlso Not TypeOf mnuItem Is ToolStripSeparator Then
+                        If mnuItem.Available AndAlso mnuItem.Enabled AndAlso Not TypeOf mnuItem Is ToolStripSeparator Then
                             colEnabled.Add(mnuItem.Text.Replace("&", ""))
                         End If
                     Next
