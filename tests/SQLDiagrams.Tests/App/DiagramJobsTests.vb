@@ -11,23 +11,10 @@ Namespace App
     ''' and the panes, answering the dialogs through their controls. Server: the stand-in's SAMPLE.
     ''' </summary>
     Public Class DiagramJobsTests
-        Implements IDisposable
+        Inherits UserSession
 
         Private Const DB As String = "SAMPLE.Shop.dbo."
         Private Shared ReadOnly ORDERS_DIAGRAM As String() = {"CustomerTotal", "Customers", "OrderLines", "OrderTotals", "Orders", "PlaceOrder"}
-
-        ''' <summary>What the user does next: given an open dialog, the action to take on it, or Nothing.</summary>
-        Private ReadOnly m_colSteps As New Queue(Of Func(Of Form, Action))
-        Private ReadOnly m_colMessages As New List(Of String)
-        Private ReadOnly m_colErrors As New List(Of String)
-        Private ReadOnly m_colHandled As New HashSet(Of Form)
-        Private WithEvents m_tmrUser As New Timer With {.Interval = 150}
-        Private m_frm As frmMain
-
-        ''' <summary>The stand-in server reads the sample servers beside the tests (not in a shadow copy).</summary>
-        Public Sub New()
-            Environment.SetEnvironmentVariable("SQLDMO_SERVERS", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "servers"))
-        End Sub
 
 #Region " The jobs "
 
@@ -38,7 +25,7 @@ Namespace App
         ''' </summary>
         <Fact>
         Public Sub OpenRelationshipsDiagramDrawsTheTableAndItsRelatedObjects()
-            Start()
+            NewProject()
             Table("Orders (dbo)").Selected = True
             Choose("View", "Open Relationships Diagram")
             Assert.Equal("SAMPLE.Shop.Orders (dbo)", Documents.FocusedDocument.Text)
@@ -65,7 +52,7 @@ Namespace App
         ''' </summary>
         <Fact>
         Public Sub AddRelationshipsDiagramTakesObjectsDroppedFromTheTree()
-            Start()
+            NewProject()
             Expand("Server Groups", "Main Group", "SAMPLE [MSSQL 2000]", "Databases", "Shop").Selected = True
             Choose("Diagram", "Add Diagram...", "Add Relationships Diagram")
             Assert.Equal("New Diagram - SAMPLE.Shop", Documents.FocusedDocument.Text)
@@ -270,57 +257,15 @@ Namespace App
 
 #Region " The user "
 
-        ''' <summary>Starts the main window (closing the notices by their OK buttons) and a new project on SAMPLE.</summary>
-        Private Sub Start()
-            m_tmrUser.Start()
-            m_frm = TrialNotice.Create(Function() New frmMain)
-            m_frm.Show()
-            If Tree.Nodes.Count > 0 Then Choose("File", "Close Project")
-            m_colSteps.Enqueue(Function(frm As Form) If(TypeOf frm Is frmServer_NewRegistration, _
-                Sub()
-                    Find(Of ComboBox)(frm, "cbServerType").SelectedIndex = 0
-                    Find(Of ComboBox)(frm, "cbServerName").Text = "SAMPLE"
-                    Find(Of RadioButton)(frm, "rbAuthenticationMethod_SQL").Checked = True
-                    Find(Of TextBox)(frm, "txtUsername").Text = "diagrams"
-                    Find(Of TextBox)(frm, "txtPassword").Text = "diagrams2000"
-                    Find(Of Button)(frm, "cmdOK").PerformClick()
-                End Sub, Nothing))
-            m_colSteps.Enqueue(Function(frm As Form) If(TypeOf frm Is frmPopUp_Hint, Sub() CType(frm.AcceptButton, Button).PerformClick(), Nothing))
-            Choose("File", "New Project")
-            Done()
-        End Sub
-
         Private Sub OpenOrders()
-            Start()
+            NewProject()
             Table("Orders (dbo)").Selected = True
             Choose("View", "Open Relationships Diagram")
-        End Sub
-
-        ''' <summary>Opens the menu (and submenus) and clicks the command, as shown (enabled) there.</summary>
-        Private Sub Choose(ByVal ParamArray arrPath() As String)
-            Dim mnuItem As ToolStripItem = MenuItem(arrPath)
-            Assert.True(mnuItem IsNot Nothing AndAlso mnuItem.Enabled, String.Join(" > ", arrPath) & " is offered")
-            mnuItem.PerformClick()
         End Sub
 
         Private Function Offered(ByVal ParamArray arrPath() As String) As Boolean
             Dim mnuItem As ToolStripItem = MenuItem(arrPath)
             Return mnuItem IsNot Nothing AndAlso mnuItem.Enabled
-        End Function
-
-        Private Function MenuItem(ByVal arrPath() As String) As ToolStripItem
-            Dim colItems As ToolStripItemCollection = CType(m_frm.Controls.Find("C1MainMenu", True)(0), MenuStrip).Items
-            Dim mnuItem As ToolStripItem = Nothing
-            For Each szText As String In arrPath
-                mnuItem = colItems.Cast(Of ToolStripItem).FirstOrDefault(Function(i) i.Available AndAlso i.Text.Replace("&", "") = szText)
-                If mnuItem Is Nothing OrElse szText Is arrPath.Last() Then Exit For
-                CType(mnuItem, ToolStripMenuItem).ShowDropDown()
-                colItems = CType(mnuItem, ToolStripMenuItem).DropDownItems
-            Next
-            For Each mnuTop As ToolStripMenuItem In CType(m_frm.Controls.Find("C1MainMenu", True)(0), MenuStrip).Items
-                mnuTop.HideDropDown()
-            Next
-            Return mnuItem
         End Function
 
         ''' <summary>Opens the control's context menu and clicks the command.</summary>
@@ -348,12 +293,6 @@ Namespace App
             Dim objScreen As Point = Diagram.PointToScreen(objPoint)
             Raise(Diagram, "OnDragDrop", New DragEventArgs(New DataObject(Tree.SelectedNodes), 0, objScreen.X, objScreen.Y, DragDropEffects.All, DragDropEffects.Move))
         End Sub
-
-        Private ReadOnly Property Tree() As UltraTree
-            Get
-                Return Find(Of UltraTree)(m_frm, "TreeView")
-            End Get
-        End Property
 
         Private ReadOnly Property Documents() As DocumentManager.DocumentManager
             Get
@@ -389,117 +328,12 @@ Namespace App
             Return Expand("Server Groups", "Main Group", "SAMPLE [MSSQL 2000]", "Databases", "Shop", "Tables").Nodes.Cast(Of UltraTreeNode).Single(Function(n) n.Text = szName)
         End Function
 
-        ''' <summary>Expands each node on the path as a click on its plus sign does.</summary>
-        Private Function Expand(ByVal ParamArray arrPath() As String) As UltraTreeNode
-            Dim colNodes As IEnumerable = Tree.Nodes
-            Dim ndFound As UltraTreeNode = Nothing
-            For Each szText As String In arrPath
-                ndFound = colNodes.Cast(Of UltraTreeNode).Single(Function(n) n.Text = szText)
-                ndFound.Expanded = True
-                colNodes = ndFound.Nodes
-            Next
-            Return ndFound
-        End Function
-
         Private Shared Function Descendants(ByVal nd As UltraTreeNode) As IEnumerable(Of UltraTreeNode)
             Return nd.Nodes.Cast(Of UltraTreeNode).SelectMany(Function(n) {n}.Concat(Descendants(n)))
         End Function
 
         Private Shared Sub Raise(ByVal ctl As Control, ByVal szMethod As String, ByVal e As EventArgs)
             ctl.GetType().GetMethod(szMethod, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {e.GetType()}, Nothing).Invoke(ctl, {e})
-        End Sub
-
-        Private Sub Act(ByVal objAction As Action(Of Form))
-            m_colSteps.Enqueue(Function(frm As Form) If(frm.GetType().Name = "DialogForm", Sub() objAction(frm), Nothing))
-        End Sub
-
-        ''' <summary>Types into the name box (InputBox, a plain Form with a text box) and presses OK.</summary>
-        Private Sub Type(ByVal szText As String)
-            m_colSteps.Enqueue(Function(frm As Form) If(frm.GetType() Is GetType(Form) AndAlso All(Of TextBox)(frm).Any(), _
-                Sub()
-                    All(Of TextBox)(frm).Single().Text = szText
-                    All(Of Button)(frm).First(Function(b) b.Text.Replace("&", "") = "OK").PerformClick()
-                End Sub, Nothing))
-        End Sub
-
-        ''' <summary>Notes the message box and presses the button.</summary>
-        Private Sub Reply(ByVal szButton As String)
-            m_colSteps.Enqueue(Function(frm As Form) If(frm.GetType().Name = "MessageBoxForm", _
-                Sub()
-                    m_colMessages.Add(frm.Text)
-                    All(Of Button)(frm).First(Function(b) b.Text.Replace("&", "") = szButton).PerformClick()
-                End Sub, Nothing))
-        End Sub
-
-        ''' <summary>Lets the program run until the user has done every step; no error was shown.</summary>
-        Private Sub Done()
-            Dim dtEnd As Date = Now.AddSeconds(30)
-            While m_colSteps.Count > 0 AndAlso Now < dtEnd
-                Application.DoEvents()
-                Threading.Thread.Sleep(20)
-            End While
-            Application.DoEvents()
-            Assert.True(m_colErrors.Count = 0, String.Join(vbCrLf, m_colErrors))
-            Assert.Equal(0, m_colSteps.Count)
-        End Sub
-
-        Private Sub m_tmrUser_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles m_tmrUser.Tick
-            For Each frm As Form In Application.OpenForms.Cast(Of Form).ToArray()
-                If TypeOf frm Is frmMain OrElse Not frm.Visible OrElse frm.IsDisposed OrElse m_colHandled.Contains(frm) Then Continue For
-                If TypeOf frm Is frmTrialAlert Then
-                    If Find(Of Button)(frm, "cmdOK").Enabled Then Handle(frm, Sub() Find(Of Button)(frm, "cmdOK").PerformClick())
-                ElseIf TypeOf frm Is frmException Then
-                    Handle(frm, Sub()
-                                    m_colErrors.Add(Find(Of TextBox)(frm, "txtErrorDetails").Text)
-                                    frm.Close()
-                                End Sub)
-                ElseIf m_colSteps.Count > 0 AndAlso m_colSteps.Peek()(frm) IsNot Nothing Then
-                    Handle(frm, m_colSteps.Dequeue()(frm))
-                ElseIf frm.GetType().Name = "MessageBoxForm" Then
-                    ' A message the user did not expect is noted as an error and closed.
-                    Handle(frm, Sub()
-                                    m_colErrors.Add(frm.Text)
-                                    frm.Close()
-                                End Sub)
-                End If
-            Next
-        End Sub
-
-        ''' <summary>Runs the action on the dialog once; dialogs it opens are answered meanwhile.</summary>
-        Private Sub Handle(ByVal frm As Form, ByVal objAction As Action)
-            m_colHandled.Add(frm)
-            Try
-                objAction()
-            Catch ex As Exception
-                m_colErrors.Add(ex.ToString())
-            Finally
-                m_colHandled.Remove(frm)
-            End Try
-        End Sub
-
-        Private Shared Function Find(Of T As Control)(ByVal ctl As Control, ByVal szName As String) As T
-            Return CType(ctl.Controls.Find(szName, True)(0), T)
-        End Function
-
-        Private Shared Function All(Of T As Control)(ByVal ctl As Control) As IEnumerable(Of T)
-            Return ctl.Controls.Cast(Of Control).SelectMany(Function(c) All(Of T)(c).Concat(If(TypeOf c Is T, {CType(c, T)}, {})))
-        End Function
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            If m_frm IsNot Nothing AndAlso Not m_frm.IsDisposed Then
-                For Each frmChild As Form In m_frm.MdiChildren
-                    frmChild.Close()
-                Next
-                If Tree.Nodes.Count > 0 Then Choose("File", "Close Project")
-                m_frm.Close()
-                m_frm.Dispose()
-            End If
-            For Each frm As Form In Application.OpenForms.Cast(Of Form).ToArray()
-                frm.Close()
-            Next
-            m_tmrUser.Stop()
-            m_tmrUser.Dispose()
-            Environment.SetEnvironmentVariable("SQLDMO_SERVERS", Nothing)
         End Sub
 
 #End Region
