@@ -232,7 +232,7 @@ Partial Public Class Model
 
                 ' A new Line is built from the serialized form instead of reusing the buffered
                 ' instance. This lets the same buffer be pasted more than once.
-                Dim newLine As New Line(bufferedLine.Serialize(bufferedLine.Key), mobjShapes)
+                Dim newLine As Line = CType(Activator.CreateInstance(bufferedLine.GetType, New Object() {bufferedLine.Serialize(bufferedLine.Key), mobjShapes}), Line)
 
                 Dim linePivot As Pivot
                 For Each linePivot In newLine.Pivots
@@ -263,7 +263,8 @@ Partial Public Class Model
 
             For Each bufferedShape As Shape In ib.ShapesBuffer
 
-                Dim newShape As New Shape(bufferedShape.Serialize(bufferedShape.Key))
+                Dim newShape As Shape = CType(Activator.CreateInstance(bufferedShape.GetType, New Object() {bufferedShape.Serialize(bufferedShape.Key)}), Shape)
+                newShape.Tag = bufferedShape.Tag
 
                 ' Point.IsEmpty is True for (0,0), so pasting at the origin counts as no location.
                 ' Every shape gets the same pasteLocation.
@@ -350,14 +351,16 @@ Partial Public Class Model
         Dim bufferLines As New ArrayList
 
         For Each bufferedShape As Shape In ib.ShapesBuffer
-            Dim copyShape As New Shape(bufferedShape.Serialize(bufferedShape.Key))
+            Dim copyShape As Shape = CType(Activator.CreateInstance(bufferedShape.GetType, New Object() {bufferedShape.Serialize(bufferedShape.Key)}), Shape)
+            ' The xml keeps only the Tag's type name, so the copy takes the Tag itself.
+            copyShape.Tag = bufferedShape.Tag
             bufferShapes.Add(copyShape)
             snapShapes.Add(copyShape.Key, copyShape)
         Next
 
         ' Lines are rebuilt against the copied shapes, so no copy is tied to a shape of the model.
         For Each bufferedLine As Line In ib.LinesBuffer
-            bufferLines.Add(New Line(bufferedLine.Serialize(bufferedLine.Key), snapShapes))
+            bufferLines.Add(Activator.CreateInstance(bufferedLine.GetType, New Object() {bufferedLine.Serialize(bufferedLine.Key), snapShapes}))
         Next
 
         ib.ShapesBuffer = bufferShapes

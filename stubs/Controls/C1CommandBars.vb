@@ -180,8 +180,9 @@ Namespace C1.Win.C1Command
 
     ''' <summary>
     ''' A menu item for a command. Its shortcut asks the command for its state first and runs it
-    ''' only when enabled and shown, and only from a shown menu of the form that has the focus;
-    ''' otherwise the key goes on as if the item were not there.
+    ''' only when enabled (a hidden command's shortcut still runs, as a hidden menu item's does), and
+    ''' only from a shown menu of the form that has the focus; otherwise the key goes on as if the
+    ''' item were not there.
     ''' </summary>
     Friend Class C1MenuItem
         Inherits ToolStripMenuItem
@@ -197,7 +198,7 @@ Namespace C1.Win.C1Command
                 If objSource IsNot Nothing AndAlso objSource.TopLevelControl IsNot objTop.TopLevelControl Then Return False
                 Dim objCommand As C1Command = CType(Me.Tag, MergeEntry).Link.Command
                 objCommand.QueryState()
-                If Not objCommand.m_bEnabled OrElse Not objCommand.Visible Then Return False
+                If Not objCommand.m_bEnabled Then Return False
                 objCommand.PerformClick()
                 Return True
             End If

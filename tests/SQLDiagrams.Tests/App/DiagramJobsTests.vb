@@ -171,6 +171,22 @@ Namespace App
             Done()
         End Sub
 
+        ''' <summary>
+        ''' Ctrl+C, Ctrl+V (the hidden Edit > Copy and Paste): the copy of the selected shape is pasted
+        ''' as a relationships shape, and the diagram draws it.
+        ''' </summary>
+        <Fact>
+        Public Sub CopyAndPasteWithTheShortcuts()
+            OpenOrders()
+            Shape("Customers").Selected = True
+            Press(System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.C)
+            Press(System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.V)
+            Done()
+            Assert.Equal(7, Shapes().Length)
+            Assert.Equal(2, Shapes().Count(Function(s) s.Caption = Shape("Customers").Caption))
+            Diagram.RenderModel(Diagram.ClientRectangle)
+        End Sub
+
         ''' <summary>Save As SVG writes the diagram as an SVG file.</summary>
         <Fact>
         Public Sub SaveAsSvgWritesTheDiagram()
@@ -275,6 +291,11 @@ Namespace App
             ctl.ContextMenuStrip.Close()
             Assert.True(mnuItem.Enabled, szCommand & " is offered")
             mnuItem.PerformClick()
+        End Sub
+
+        ''' <summary>Presses the keys in the diagram, as the main form takes a shortcut.</summary>
+        Private Sub Press(ByVal keyData As System.Windows.Forms.Keys)
+            m_frm.GetType().GetMethod("ProcessCmdKey", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(m_frm, {Message.Create(Diagram.Handle, &H100, IntPtr.Zero, IntPtr.Zero), keyData})
         End Sub
 
         ''' <summary>Runs Add/Remove Related Shapes, pressing the dialog's button and then OK.</summary>
